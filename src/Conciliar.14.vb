@@ -1,0 +1,94 @@
+Imports Bank_Reconciliation.Variables
+Imports Excel = Microsoft.Office.Interop.Excel
+Partial Module Conciliar
+    ''' <summary>
+    ''' Copies the rows of "Matched" whose column M is blank into a new "Unmatched" sheet. No sheet
+    ''' may already be named "Unmatched", or the rename below fails.
+    ''' </summary>
+    Public Sub CopiarNoConciliados()
+
+        ' Runs at most once because of Exit While; when seguir is False nothing happens.
+        While seguir = True
+            Globals.ThisWorkbook.Activate()
+
+            Dim Matched As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Matched"), Excel.Worksheet)
+            Dim range As Excel.Range = Globals.ThisWorkbook.Application.Cells
+
+            ' Uses the last filled row of each of columns A to O, found by jumping up from the
+            ' sheet's bottom row, so a column that ends early still counts. On an empty sheet each
+            ' lookup gives row 1.
+            totalfilas = formula.Max(Globals.ThisWorkbook.Worksheets("Matched").Range("A" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("B" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("C" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("D" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("E" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("F" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("G" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("H" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("I" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("J" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("K" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("L" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("M" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("N" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("O" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row)
+
+            Globals.ThisWorkbook.Worksheets("Matched").Copy(After:=Globals.ThisWorkbook.Sheets(Globals.ThisWorkbook.Worksheets.Count))
+            Globals.ThisWorkbook.Worksheets(Globals.ThisWorkbook.Worksheets.Count).Name = "Unmatched"
+
+            Dim s2 As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Unmatched"), Excel.Worksheet)
+            ' The copy is emptied so the paste below lands on a blank sheet.
+            s2.Cells.Clear()
+
+            Globals.ThisWorkbook.Worksheets("Matched").Activate()
+
+            ' Field 13 is column M; the "=" criterion keeps rows where M is empty. The range is
+            ' always A:O.
+            CType(Matched, Excel._Worksheet).Range(range(1, 1), range(totalfilas, 15)).AutoFilter(13, "=", Excel.XlAutoFilterOperator.xlAnd)
+            CType(Matched, Excel._Worksheet).Range(range(1, 1), range(totalfilas, 15)).Copy()
+
+            Globals.ThisWorkbook.Worksheets("Unmatched").Activate()
+            Globals.ThisWorkbook.Worksheets("Unmatched").Cells(1, 1).Select()
+            Globals.ThisWorkbook.Worksheets("Unmatched").Paste()
+
+            ' Clears the column M criterion first, then the second call turns the filter off.
+            Matched.Columns("A:N").AutoFilter(Field:=13)
+            Matched.Columns("A:N").AutoFilter()
+
+            Exit While
+
+        End While
+
+    End Sub
+    ''' <summary>
+    ''' Needs the "Unmatched" sheet made by CopiarNoConciliados.
+    ''' </summary>
+    Public Sub OrdenarNoRegularizados()
+
+        While seguir = True
+            Globals.ThisWorkbook.Activate()
+
+            Dim ws As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Matched"), Excel.Worksheet)
+            Dim s2 As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Unmatched"), Excel.Worksheet)
+
+            Globals.ThisWorkbook.Worksheets("Unmatched").Activate()
+            s2.Columns("A:O").Select()
+
+            s2.Sort.SortFields.Clear()
+            ' Keys apply in the order added: J, then A, I, B, C, H, D, E.
+            s2.Sort.SortFields.Add(s2.Columns("J:J"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            s2.Sort.SortFields.Add(s2.Columns("A:A"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            s2.Sort.SortFields.Add(s2.Columns("I:I"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            s2.Sort.SortFields.Add(s2.Columns("B:B"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            s2.Sort.SortFields.Add(s2.Columns("C:C"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            s2.Sort.SortFields.Add(s2.Columns("H:H"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            s2.Sort.SortFields.Add(s2.Columns("D:D"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            s2.Sort.SortFields.Add(s2.Columns("E:E"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            With s2.Sort
+                .SetRange(s2.Columns("A:O"))
+                ' Row 1 is treated as a header and stays on top.
+                .Header = Excel.XlYesNoGuess.xlYes
+                .MatchCase = False
+                .Orientation = Excel.XlSortOrientation.xlSortColumns
+                .SortMethod = Excel.XlSortMethod.xlPinYin
+                .Apply()
+            End With
+
+            ws.Columns("J:L").Delete()
+            ' Runs after the columns shift left. Deleting J:L moves the old M to J, so K:M now
+            ' holds the old N, O and P.
+            ws.Columns("K:M").Delete()
+            s2.Columns("J:N").Delete()
+
+            Exit While
+
+        End While
+
+    End Sub
+End Module

@@ -1,0 +1,25 @@
+Imports Microsoft.Office.Interop
+Imports Microsoft.Office.Interop.Excel
+Imports Microsoft.VisualBasic.ApplicationServices
+Imports Microsoft.VisualBasic.FileIO
+Module Reporte
+#Region "Variables Globales"
+
+#End Region
+    Public Sub ReporteConciliacion()
+        seguir = True
+        Globals.ThisWorkbook.Activate()
+        ' Runs at most once: Exit While leaves after the first pass.
+        While seguir = True
+            InicioReporte()
+            PruebaReporte()
+            CopiarHojaReporte()
+            OrdenarReporte()
+            CopiarDatosReporte()
+            ' Returns the user to this workbook after the report steps.
+            Globals.ThisWorkbook.Activate()
+            Exit While
+        End While
+    End Sub
+
+End Module
