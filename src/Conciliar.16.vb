@@ -110,6 +110,9 @@ Partial Module Conciliar
                     frmproceso.Close()
                     Globals.ThisWorkbook.Application.Visible = True
                     Mensaje()
+                    ' Each finished run counts towards the testing period that ButtonConciliar checks.
+                    My.Settings.Ejecucion += 1
+                    My.Settings.Save()
                 End If
                 Exit Do
             Loop

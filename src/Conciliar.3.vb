@@ -22,10 +22,10 @@ Partial Module Conciliar
             totalfilas = formula.Max(Globals.ThisWorkbook.Worksheets("Bank Statement").Range("A" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Bank Statement").Range("B" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Bank Statement").Range("C" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Bank Statement").Range("D" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Bank Statement").Range("E" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Bank Statement").Range("F" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Bank Statement").Range("G" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Bank Statement").Range("H" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Bank Statement").Range("I" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row)
             For i = 2 To totalfilas
                 If i > totalfilas Then Exit For
-                ' Empty cells are skipped. Math.Truncate drops the fractional part, so 45000.75
-                ' becomes 45000.
+                ' Empty cells are skipped. Date drops the time of day and keeps a date, so
+                ' 1/2/2024 18:00 becomes 1/2/2024.
                 If Not IsNothing(Globals.ThisWorkbook.Worksheets("Bank Statement").Cells(i, 1).Value) Then
-                    Globals.ThisWorkbook.Worksheets("Bank Statement").Cells(i, 10).Value = Math.Truncate(Globals.ThisWorkbook.Worksheets("Bank Statement").Cells(i, 1).Value)
+                    Globals.ThisWorkbook.Worksheets("Bank Statement").Cells(i, 10).Value = CDate(Globals.ThisWorkbook.Worksheets("Bank Statement").Cells(i, 1).Value).Date
                 End If
             Next
 
@@ -42,7 +42,7 @@ Partial Module Conciliar
             For i = 2 To totalfilas
                 If i > totalfilas Then Exit For
                 If Not IsNothing(Globals.ThisWorkbook.Worksheets("General Ledger").Cells(i, 1).Value) Then
-                    Globals.ThisWorkbook.Worksheets("General Ledger").Cells(i, 10).Value = Math.Truncate(Globals.ThisWorkbook.Worksheets("General Ledger").Cells(i, 1).Value)
+                    Globals.ThisWorkbook.Worksheets("General Ledger").Cells(i, 10).Value = CDate(Globals.ThisWorkbook.Worksheets("General Ledger").Cells(i, 1).Value).Date
                 End If
             Next
 
