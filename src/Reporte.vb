@@ -489,6 +489,15 @@ Partial Module Reporte
             'DEFINICION DE NUMERO DE FILAS CON DATOS EN COLUMNAS DE UNMATCHED
             totalfilas = formula.Max(Globals.ThisWorkbook.Worksheets("Unmatched").Range("A" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Unmatched").Range("B" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Unmatched").Range("C" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Unmatched").Range("D" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Unmatched").Range("E" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Unmatched").Range("I" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row)
 
+            'COMPLETA CON CERO DEBIT O CREDIT VACIO
+            For i = 2 To totalfilas
+                If i > totalfilas Then Exit For
+                ' Zero-filling runs before the checks below, so one-sided rows have 0 in the
+                ' empty column when Debit and Credit are tested. This is the same rule applied
+                ' earlier to the other two sheets.
+                If IsNumeric(Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value) And IsNothing(Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value) = True Then Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value = 0 Else If IsNumeric(Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value) And IsNothing(Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value) = True Then Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value = 0
+            Next
+
             'VALIDACION DE DATOS DEB
             x = 0
             If totalfilas >= 2 Then
@@ -632,15 +641,6 @@ Partial Module Reporte
 
             'DEFINICION DE NUMERO DE FILAS CON DATOS EN COLUMNAS DE UNMATCHED
             totalfilas = formula.Max(Globals.ThisWorkbook.Worksheets("Unmatched").Range("A" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Unmatched").Range("B" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Unmatched").Range("C" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Unmatched").Range("D" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Unmatched").Range("E" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Unmatched").Range("I" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row)
-
-            'COMPLETA CON CERO DEBIT O CREDIT VACIO
-            For i = 2 To totalfilas
-                If i > totalfilas Then Exit For
-                ' Zero-filling runs only after every check has passed, so one-sided rows end with
-                ' 0 in the empty column. This is the same rule applied earlier to the other two
-                ' sheets.
-                If IsNumeric(Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value) And IsNothing(Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value) = True Then Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value = 0 Else If IsNumeric(Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value) And IsNothing(Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value) = True Then Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value = 0
-            Next
 
             Globals.ThisWorkbook.Worksheets("Unmatched").Activate()
             Globals.ThisWorkbook.Worksheets("Unmatched").Cells(1, 1).Select()

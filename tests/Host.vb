@@ -84,9 +84,23 @@ Friend Class Host
         Dim last = Enumerable.Range(1, lastColumn).Max(Function(c) CInt(ws.Cells(1048576, c).End(Excel.XlDirection.xlUp).Row))
         Return Enumerable.Range(2, Math.Max(0, last - 1)).Select(Function(r) Enumerable.Range(1, lastColumn).Select(Function(c) Text(ws.Cells(r, c).Value)).ToArray()).ToList()
     End Function
+    '''<summary>The amount in column D beside a caption in column A or C of the statement.</summary>
+    Public Function Statement(caption As String) As String
+        Return Rows("Bank Reconciliation Statement", 4).First(Function(r) r(0) = caption OrElse r(2) = caption)(3)
+    End Function
+
+    '''<summary>Types into a text box key by key, as its KeyPress handler lets through.</summary>
+    Public Shared Sub TypeInto(box As TextBox, keys As String)
+        For Each key In keys
+            Dim e As New KeyPressEventArgs(key)
+            GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {e})
+            If Not e.Handled Then box.AppendText(e.KeyChar)
+        Next
+    End Sub
+
     Public Shared Function Text(v As Object) As String
         If TypeOf v Is Date Then Return CDate(v).ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture)
         If TypeOf v Is Double Then Return CDbl(v).ToString(Globalization.CultureInfo.InvariantCulture)
-        Return CStr(v)
+        Return If(CStr(v), "")
     End Function
 End Class

@@ -7,14 +7,91 @@ Public Class ReconcileTests
         Dim host As New Host()
         Host.Rules(0, 6)
         host.Reconcile()
+
         Assert.Equal({"Finished Process."}, host.Messages)
-        Dim matched = host.Rows("Matched", 10)
-        For Each r In matched
-            Console.WriteLine(String.Join(" | ", r))
+        Dim pairs = host.Rows("Matched", 10).Where(Function(r) r(9) <> "").GroupBy(Function(r) r(9)).ToList()
+        Assert.Equal({"200", "500"}, pairs.Select(Function(p) p.Max(Function(r) If(r(6) = "", r(7), r(6)))).OrderBy(Function(a) a.Length).ThenBy(Function(a) a))
+        Assert.All(pairs, Sub(p) Assert.Equal({"BS", "GL"}, p.Select(Function(r) r(8)).OrderBy(Function(o) o)))
+        Assert.All(pairs, Sub(p) Assert.Matches("^EQUAL AMOUNTS \d+$", p.Key))
+        Dim unmatched = host.Rows("Unmatched", 9)
+        Assert.Equal({"Bank fee|15||BS", "Check 102||75|GL", "Deposit|120||GL"}, unmatched.Where(Function(r) r(8) <> "").Select(Function(r) String.Join("|", r(5), r(6), r(7), r(8))).OrderBy(Function(r) r))
+        Dim totals = unmatched.Where(Function(r) r(8) = "" AndAlso r(5) <> "").ToDictionary(Function(r) r(5), Function(r) r(6))
+        Assert.Equal("285", totals("Balance per Bank Statement"))
+        Assert.Equal("345", totals("Balance per Cash Book"))
+        Assert.Equal("345", totals("Balance per Records"))
+        Assert.Equal("0", totals("Difference"))
+    End Sub
+
+    <Fact>
+    Public Sub RuleWithKeysPairsOnlyRowsThatAgreeOnThem()
+        Dim host As New Host()
+        host.Sheet("General Ledger").Range("D3").Value = "C101"
+        host.Sheet("Bank Statement").Range("D3").Value = "c101"
+        Host.Rules(0, 3)
+        host.Reconcile()
+
+        Dim labelled = host.Rows("Matched", 10).Where(Function(r) r(9) <> "").ToList()
+        Assert.Equal({"EQUAL AMOUNTS AND CODE 1", "EQUAL AMOUNTS AND CODE 1"}, labelled.Select(Function(r) r(9)))
+        Assert.All(labelled, Sub(r) Assert.Equal("Check 101", r(5)))
+        Assert.Equal(2, host.Rows("Unmatched", 9).Where(Function(r) r(5) = "Deposit" AndAlso r(8) <> "").Count(Function(r) r(6) = "500" OrElse r(7) = "500"))
+    End Sub
+
+    <Fact>
+    Public Sub TolerancePassesMatchCloseAmountsAndMarkSmallOnes()
+        Dim host As New Host()
+        host.Sheet("Bank Statement").Range("H2").Value = 500.4
+        host.Sheet("Bank Statement").Range("G4").Value = 0.3
+        Host.Rules(0.5, 6)
+        host.Reconcile()
+
+        Dim status = host.Rows("Matched", 10).ToDictionary(Function(r) r(0), Function(r) r(9))
+        Assert.Equal("EQUAL AMOUNTS 1", status("1/5/2024"))
+        Assert.Equal("EQUAL AMOUNTS WITH TOLERANCE 1", status("1/2/2024"))
+        Assert.Equal("EQUAL AMOUNTS WITH TOLERANCE 1", status("1/3/2024"))
+        Assert.Equal("AMOUNT LESS THAN TOLERANCE", status("1/31/2024"))
+        Assert.Equal("", status("1/30/2024"))
+    End Sub
+
+    <Fact>
+    Public Sub FailedChecksStopTheRunBeforeAnySheetIsMade()
+        Dim cases = New Dictionary(Of String, Action(Of Host)) From {
+            {"Select some matching rule.", Sub(h) Host.Rules(0)},
+            {"1 cell(s) in Debit or Credit Column with no numeric data in General Ledger Sheet.", Sub(h) h.Sheet("General Ledger").Range("G2").Value = "five hundred"},
+            {"1 cell(s) with no date(s) in Bank Statement Sheet.", Sub(h) h.Sheet("Bank Statement").Range("A3").Value = "soon"},
+            {"No data in Bank Statement Sheet.", Sub(h) h.Sheet("Bank Statement").Range("A2:I4").Clear()},
+            {"Data out of range in General Ledger Sheet.", Sub(h) h.Sheet("General Ledger").Range("K7").Value = 1}}
+        For Each c In cases
+            Dim host As New Host()
+            Host.Rules(0, 6)
+            c.Value.Invoke(host)
+            host.Reconcile()
+            Assert.Equal({c.Key}, host.Messages)
+            Assert.Equal({"General Ledger", "Bank Statement"}, host.Names())
         Next
-        For Each r In host.Rows("Unmatched", 9)
-            Console.WriteLine(String.Join(" | ", r))
+
+        Dim again As New Host()
+        Host.Rules(0, 6)
+        again.Reconcile()
+        again.Reconcile()
+        Assert.Equal({"Delete Matched Sheet." & vbCrLf & "If you want to keep this data, change the name of the sheet."}, again.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub TrialPeriodEndsAfterTwoRuns()
+        Dim refused As Host = Nothing
+        For run = 1 To 3
+            Dim host As New Host()
+            Host.Rules(0, 6)
+            host.Press(host.Ribbon.ButtonConciliar)
+            If host.Messages.Contains("Finished your testing period." & vbCr & "Contact with us." & vbCr & "contact@mail.example") Then
+                refused = host
+                Exit For
+            End If
+            Assert.Equal({"Finished Process."}, host.Messages)
         Next
+        Assert.NotNull(refused)
+        Assert.True(Bank_Reconciliation.My.MySettings.Default.Ejecucion >= 2)
+        Assert.Equal({"General Ledger", "Bank Statement"}, refused.Names())
     End Sub
 
 End Class

@@ -1,0 +1,40 @@
+Public Class ReportTests
+
+    <Fact>
+    Public Sub StatementListsTheUnmatchedItems()
+        Dim host As New Host()
+        Host.Rules(0, 6)
+        host.Reconcile()
+        host.Press(host.Ribbon.ButtonReporte)
+
+        Assert.Empty(host.Messages)
+        Assert.Equal({"General Ledger", "Bank Statement", "Matched", "Unmatched", "Bank Reconciliation Statement"}, host.Names())
+        Dim rows = host.Rows("Bank Reconciliation Statement", 4).Select(Function(r) String.Join("|", r)).ToList()
+        Assert.Equal({"Add: Deposits in Transit|||", "1/30/2024||Deposit|120", "||Subtotal|120"}, rows.Skip(rows.IndexOf("Add: Deposits in Transit|||")).Take(3))
+        Assert.Equal({"Less: Outstanding Checks|||", "1/9/2024|102|Check 102|75", "||Subtotal|75"}, rows.Skip(rows.IndexOf("Less: Outstanding Checks|||")).Take(3))
+        Assert.Equal({"Add: Bank Debits not in Books|||", "1/31/2024||Bank fee|15", "||Subtotal|15"}, rows.Skip(rows.IndexOf("Add: Bank Debits not in Books|||")).Take(3))
+        Assert.Equal({"Less: Bank Credits not in Books|||", "||Subtotal|0"}, rows.Skip(rows.IndexOf("Less: Bank Credits not in Books|||")).Take(2))
+        Assert.Equal("285", host.Statement("Balance per Bank Statement"))
+        Assert.Equal("345", host.Statement("Balance per Cash Book"))
+        Assert.Equal("345", host.Statement("Balance per Records"))
+        Assert.Equal("0", host.Statement("Difference"))
+    End Sub
+
+    <Fact>
+    Public Sub StatementIsRefusedWithoutMatchedOrWhenItExists()
+        Dim host As New Host()
+        host.Press(host.Ribbon.ButtonReporte)
+        Assert.Equal({"There is not Matched Sheet to do Bank Reconciliation Statement."}, host.Messages)
+        Assert.Equal({"General Ledger", "Bank Statement"}, host.Names())
+
+        Host.Rules(0, 6)
+        host.Reconcile()
+        host.Press(host.Ribbon.ButtonReporte)
+        Dim before = host.Rows("Bank Reconciliation Statement", 4).Select(Function(r) String.Join("|", r)).ToList()
+        host.Press(host.Ribbon.ButtonReporte)
+        Assert.Equal({"Delete Bank Reconciliation Statement Sheet." & vbCrLf & "If you want to keep this data, change the name of the sheet."}, host.Messages)
+        Assert.Equal(before, host.Rows("Bank Reconciliation Statement", 4).Select(Function(r) String.Join("|", r)))
+        Assert.Equal(5, host.Names().Length)
+    End Sub
+
+End Class
