@@ -672,7 +672,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
         Public ReadOnly Property Font As Font
             Get
-                Return New Font(Style())
+                Return New Font(Style(), First)
             End Get
         End Property
         Public ReadOnly Property Borders(Index As XlBordersIndex) As Border
@@ -833,12 +833,14 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class Font
         Private ReadOnly Style As IXLStyle
-        Friend Sub New(style As IXLStyle)
+        Private ReadOnly First As IXLCell
+        Friend Sub New(style As IXLStyle, first As IXLCell)
             Me.Style = style
+            Me.First = first
         End Sub
         Public Property Size As Object
             Get
-                Return Style.Font.FontSize
+                Return First.Style.Font.FontSize
             End Get
             Set(value As Object)
                 Style.Font.FontSize = CDbl(value)
@@ -846,7 +848,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
         Public Property Name As Object
             Get
-                Return Style.Font.FontName
+                Return First.Style.Font.FontName
             End Get
             Set(value As Object)
                 Style.Font.FontName = CStr(value)
@@ -854,7 +856,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
         Public Property Bold As Object
             Get
-                Return Style.Font.Bold
+                Return First.Style.Font.Bold
             End Get
             Set(value As Object)
                 Style.Font.Bold = CBool(value)

@@ -47,7 +47,8 @@ Friend Class Host
                         Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                         f.Close()
                     ElseIf f.Modal AndAlso onDialog IsNot Nothing AndAlso handled.Add(f) Then
-                        onDialog(f)
+                        ' Run from the dialog's own loop, where this timer can close the boxes it shows.
+                        f.BeginInvoke(Sub() onDialog(f))
                     End If
                 Next
             End Sub
@@ -62,6 +63,16 @@ Friend Class Host
 
     Public Shared Function Control(Of T As Control)(form As Form, name As String) As T
         Return CType(form.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ''' <summary>The Matching Rules form, reached only after a start has made ThisWorkbook.</summary>
+    Public Shared ReadOnly Property RulesForm As FormParametros
+        Get
+            Return Variables.parametro
+        End Get
+    End Property
+    Public Shared Function RuleSixAndTolerance() As Tuple(Of Boolean, Double)
+        Return Tuple.Create(Variables.parametro6, Variables.ValorTolerancia)
     End Function
 
     ''' <summary>Sets the matching rules as the Matching Rules dialog keeps them.</summary>

@@ -4,16 +4,16 @@ Public Class ReconcileTests
 
     <Fact>
     Public Sub ReconcileMatchesPairsAndTotalsTheRest()
-        Dim host As New Host()
+        Dim excel As New Host()
         Host.Rules(0, 6)
-        host.Reconcile()
+        excel.Reconcile()
 
-        Assert.Equal({"Finished Process."}, host.Messages)
-        Dim pairs = host.Rows("Matched", 10).Where(Function(r) r(9) <> "").GroupBy(Function(r) r(9)).ToList()
+        Assert.Equal({"Finished Process."}, excel.Messages)
+        Dim pairs = excel.Rows("Matched", 10).Where(Function(r) r(9) <> "").GroupBy(Function(r) r(9)).ToList()
         Assert.Equal({"200", "500"}, pairs.Select(Function(p) p.Max(Function(r) If(r(6) = "", r(7), r(6)))).OrderBy(Function(a) a.Length).ThenBy(Function(a) a))
         Assert.All(pairs, Sub(p) Assert.Equal({"BS", "GL"}, p.Select(Function(r) r(8)).OrderBy(Function(o) o)))
         Assert.All(pairs, Sub(p) Assert.Matches("^EQUAL AMOUNTS \d+$", p.Key))
-        Dim unmatched = host.Rows("Unmatched", 9)
+        Dim unmatched = excel.Rows("Unmatched", 9)
         Assert.Equal({"Bank fee|15||BS", "Check 102||75|GL", "Deposit|120||GL"}, unmatched.Where(Function(r) r(8) <> "").Select(Function(r) String.Join("|", r(5), r(6), r(7), r(8))).OrderBy(Function(r) r))
         Dim totals = unmatched.Where(Function(r) r(8) = "" AndAlso r(5) <> "").ToDictionary(Function(r) r(5), Function(r) r(6))
         Assert.Equal("285", totals("Balance per Bank Statement"))
@@ -24,27 +24,27 @@ Public Class ReconcileTests
 
     <Fact>
     Public Sub RuleWithKeysPairsOnlyRowsThatAgreeOnThem()
-        Dim host As New Host()
-        host.Sheet("General Ledger").Range("D3").Value = "C101"
-        host.Sheet("Bank Statement").Range("D3").Value = "c101"
+        Dim excel As New Host()
+        excel.Sheet("General Ledger").Range("D3").Value = "C101"
+        excel.Sheet("Bank Statement").Range("D3").Value = "c101"
         Host.Rules(0, 3)
-        host.Reconcile()
+        excel.Reconcile()
 
-        Dim labelled = host.Rows("Matched", 10).Where(Function(r) r(9) <> "").ToList()
+        Dim labelled = excel.Rows("Matched", 10).Where(Function(r) r(9) <> "").ToList()
         Assert.Equal({"EQUAL AMOUNTS AND CODE 1", "EQUAL AMOUNTS AND CODE 1"}, labelled.Select(Function(r) r(9)))
         Assert.All(labelled, Sub(r) Assert.Equal("Check 101", r(5)))
-        Assert.Equal(2, host.Rows("Unmatched", 9).Where(Function(r) r(5) = "Deposit" AndAlso r(8) <> "").Count(Function(r) r(6) = "500" OrElse r(7) = "500"))
+        Assert.Equal(2, excel.Rows("Unmatched", 9).Where(Function(r) r(5) = "Deposit" AndAlso r(8) <> "").Count(Function(r) r(6) = "500" OrElse r(7) = "500"))
     End Sub
 
     <Fact>
     Public Sub TolerancePassesMatchCloseAmountsAndMarkSmallOnes()
-        Dim host As New Host()
-        host.Sheet("Bank Statement").Range("H2").Value = 500.4
-        host.Sheet("Bank Statement").Range("G4").Value = 0.3
+        Dim excel As New Host()
+        excel.Sheet("Bank Statement").Range("H2").Value = 500.4
+        excel.Sheet("Bank Statement").Range("G4").Value = 0.3
         Host.Rules(0.5, 6)
-        host.Reconcile()
+        excel.Reconcile()
 
-        Dim status = host.Rows("Matched", 10).ToDictionary(Function(r) r(0), Function(r) r(9))
+        Dim status = excel.Rows("Matched", 10).ToDictionary(Function(r) r(0), Function(r) r(9))
         Assert.Equal("EQUAL AMOUNTS 1", status("1/5/2024"))
         Assert.Equal("EQUAL AMOUNTS WITH TOLERANCE 1", status("1/2/2024"))
         Assert.Equal("EQUAL AMOUNTS WITH TOLERANCE 1", status("1/3/2024"))
@@ -61,12 +61,12 @@ Public Class ReconcileTests
             {"No data in Bank Statement Sheet.", Sub(h) h.Sheet("Bank Statement").Range("A2:I4").Clear()},
             {"Data out of range in General Ledger Sheet.", Sub(h) h.Sheet("General Ledger").Range("K7").Value = 1}}
         For Each c In cases
-            Dim host As New Host()
+            Dim excel As New Host()
             Host.Rules(0, 6)
-            c.Value.Invoke(host)
-            host.Reconcile()
-            Assert.Equal({c.Key}, host.Messages)
-            Assert.Equal({"General Ledger", "Bank Statement"}, host.Names())
+            c.Value.Invoke(excel)
+            excel.Reconcile()
+            Assert.Equal({c.Key}, excel.Messages)
+            Assert.Equal({"General Ledger", "Bank Statement"}, excel.Names())
         Next
 
         Dim again As New Host()
@@ -80,14 +80,14 @@ Public Class ReconcileTests
     Public Sub TrialPeriodEndsAfterTwoRuns()
         Dim refused As Host = Nothing
         For run = 1 To 3
-            Dim host As New Host()
+            Dim excel As New Host()
             Host.Rules(0, 6)
-            host.Press(host.Ribbon.ButtonConciliar)
-            If host.Messages.Contains("Finished your testing period." & vbCr & "Contact with us." & vbCr & "contact@mail.example") Then
-                refused = host
+            excel.Press(excel.Ribbon.ButtonConciliar)
+            If excel.Messages.Contains("Finished your testing period." & vbCr & "Contact with us." & vbCr & "contact@mail.example") Then
+                refused = excel
                 Exit For
             End If
-            Assert.Equal({"Finished Process."}, host.Messages)
+            Assert.Equal({"Finished Process."}, excel.Messages)
         Next
         Assert.NotNull(refused)
         Assert.True(Bank_Reconciliation.My.MySettings.Default.Ejecucion >= 2)
