@@ -79,10 +79,7 @@ Namespace Microsoft.Office.Interop.Excel
         Public ReadOnly Property Workbooks As New Workbooks(Me)
 
         ''' <summary>Setting False (or anything) ends copy mode, as in Excel.</summary>
-        Public Property CutCopyMode As Object
-            Get
-                Return Clipboard IsNot Nothing
-            End Get
+        Public WriteOnly Property CutCopyMode As Object
             Set(value As Object)
                 Clipboard = Nothing
             End Set
@@ -207,13 +204,12 @@ Namespace Microsoft.Office.Interop.Excel
                 Return Book.Wrap(Book.Xl.Worksheets.Worksheet(CInt(Index)))
             End Get
         End Property
-        Public Function Add(Optional Before As Object = Nothing, Optional After As Object = Nothing) As Object
+        Public Function Add(Optional After As Object = Nothing) As Object
             Dim n = Count + 1
             While Book.Xl.Worksheets.Contains("Sheet" & n)
                 n += 1
             End While
-            Dim position = If(After IsNot Nothing, CType(After, Worksheet).Xl.Position + 1, If(Before IsNot Nothing, CType(Before, Worksheet).Xl.Position, 1))
-            Dim sheet = Book.Wrap(Book.Xl.Worksheets.Add("Sheet" & n, position))
+            Dim sheet = Book.Wrap(Book.Xl.Worksheets.Add("Sheet" & n, If(After Is Nothing, 1, CType(After, Worksheet).Xl.Position + 1)))
             sheet.Activate()
             Return sheet
         End Function
@@ -523,18 +519,12 @@ Namespace Microsoft.Office.Interop.Excel
                 Next
             End Set
         End Property
-        Public Property Formula As Object
-            Get
-                Return If(First.HasFormula, "=" & First.FormulaA1, Read(First))
-            End Get
+        Public WriteOnly Property Formula As Object
             Set(value As Object)
                 Me.Value = value
             End Set
         End Property
-        Public Property FormulaR1C1 As Object
-            Get
-                Return If(First.HasFormula, "=" & First.FormulaR1C1, Read(First))
-            End Get
+        Public WriteOnly Property FormulaR1C1 As Object
             Set(value As Object)
                 Me.Value = value
             End Set
@@ -699,18 +689,12 @@ Namespace Microsoft.Office.Interop.Excel
                 Style().NumberFormat.Format = CStr(value)
             End Set
         End Property
-        Public Property HorizontalAlignment As Object
-            Get
-                Return If(First.Style.Alignment.Horizontal = XLAlignmentHorizontalValues.Center, XlHAlign.xlHAlignCenter, 1)
-            End Get
+        Public WriteOnly Property HorizontalAlignment As Object
             Set(value As Object)
                 Style().Alignment.Horizontal = If(CInt(value) = XlHAlign.xlHAlignCenter, XLAlignmentHorizontalValues.Center, XLAlignmentHorizontalValues.General)
             End Set
         End Property
-        Public Property ColumnWidth As Object
-            Get
-                Return Xl.Column(C1).Width
-            End Get
+        Public WriteOnly Property ColumnWidth As Object
             Set(value As Object)
                 For c = C1 To C2
                     Xl.Column(c).Width = CDbl(value)
@@ -809,11 +793,7 @@ Namespace Microsoft.Office.Interop.Excel
             Me.First = first
         End Sub
         ''' <summary>Excel's colour number: red + green * 256 + blue * 65536.</summary>
-        Public Property Color As Object
-            Get
-                Dim c = First.Style.Fill.BackgroundColor.Color
-                Return CInt(c.R) + CInt(c.G) * 256 + CInt(c.B) * 65536
-            End Get
+        Public WriteOnly Property Color As Object
             Set(value As Object)
                 Dim v = CInt(value)
                 Style.Fill.BackgroundColor = XLColor.FromArgb(v And 255, (v >> 8) And 255, (v >> 16) And 255)
@@ -838,18 +818,12 @@ Namespace Microsoft.Office.Interop.Excel
             Me.Style = style
             Me.First = first
         End Sub
-        Public Property Size As Object
-            Get
-                Return First.Style.Font.FontSize
-            End Get
+        Public WriteOnly Property Size As Object
             Set(value As Object)
                 Style.Font.FontSize = CDbl(value)
             End Set
         End Property
-        Public Property Name As Object
-            Get
-                Return First.Style.Font.FontName
-            End Get
+        Public WriteOnly Property Name As Object
             Set(value As Object)
                 Style.Font.FontName = CStr(value)
             End Set

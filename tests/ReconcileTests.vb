@@ -20,6 +20,8 @@ Public Class ReconcileTests
         Assert.Equal("345", totals("Balance per Cash Book"))
         Assert.Equal("345", totals("Balance per Records"))
         Assert.Equal("0", totals("Difference"))
+        Assert.True(CBool(excel.Sheet("Unmatched").Range("I1").Font.Bold))
+        Assert.Equal("#,##0.00", CStr(excel.Sheet("Unmatched").Range("G" & (unmatched.Count + 1)).NumberFormat))
     End Sub
 
     <Fact>
@@ -41,10 +43,12 @@ Public Class ReconcileTests
         Dim excel As New Host()
         excel.Sheet("Bank Statement").Range("H2").Value = 500.4
         excel.Sheet("Bank Statement").Range("G4").Value = 0.3
-        Host.Rules(0.5, 6)
+        Host.Rules(0.5, 6, 12)
         excel.Reconcile()
 
         Dim status = excel.Rows("Matched", 10).ToDictionary(Function(r) r(0), Function(r) r(9))
+        Dim red = Enumerable.Range(2, status.Count).SelectMany(Function(r) {"G", "H"}.Where(Function(c) CInt(excel.Sheet("Matched").Range(c & r).Interior.ColorIndex) = 3).Select(Function(c) Host.Text(excel.Sheet("Matched").Range(c & r).Value)))
+        Assert.Equal({"200", "200", "500", "500.4"}, red.OrderBy(Function(v) v))
         Assert.Equal("EQUAL AMOUNTS 1", status("1/5/2024"))
         Assert.Equal("EQUAL AMOUNTS WITH TOLERANCE 1", status("1/2/2024"))
         Assert.Equal("EQUAL AMOUNTS WITH TOLERANCE 1", status("1/3/2024"))
@@ -91,7 +95,13 @@ Public Class ReconcileTests
         Next
         Assert.NotNull(refused)
         Assert.True(Bank_Reconciliation.My.MySettings.Default.Ejecucion >= 2)
-        Assert.Equal({"General Ledger", "Bank Statement"}, refused.Names())
+
+        Dim results As New Host()
+        Host.Rules(0, 6)
+        results.Reconcile()
+        results.Press(results.Ribbon.ButtonConciliar)
+        Assert.Equal(refused.Messages, results.Messages)
+        Assert.Equal({"General Ledger", "Bank Statement"}, results.Names())
     End Sub
 
 End Class
