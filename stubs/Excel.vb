@@ -908,7 +908,7 @@ Namespace Microsoft.Office.Interop.Excel
                 Return 0
             End Function
             Private Shared Function Rank(x As Object, y As Object) As Integer
-                Dim nx = If(TypeOf x Is Date, CDate(x).ToOADate(), TryCast(x, Object)), ny = If(TypeOf y Is Date, CDate(y).ToOADate(), TryCast(y, Object))
+                Dim nx As Object = If(TypeOf x Is Date, CDate(x).ToOADate(), x), ny As Object = If(TypeOf y Is Date, CDate(y).ToOADate(), y)
                 Dim numX = TypeOf nx Is Double, numY = TypeOf ny Is Double
                 If numX AndAlso numY Then Return CDbl(nx).CompareTo(CDbl(ny))
                 If numX <> numY Then Return If(numX, -1, 1)

@@ -25,17 +25,19 @@ Public Class ReconcileTests
     End Sub
 
     <Fact>
-    Public Sub RuleWithKeysPairsOnlyRowsThatAgreeOnThem()
+    Public Sub RulesWithKeysPairOnlyRowsThatAgreeOnThem()
         Dim excel As New Host()
         excel.Sheet("General Ledger").Range("D3").Value = "C101"
         excel.Sheet("Bank Statement").Range("D3").Value = "c101"
-        Host.Rules(0, 3)
+        excel.Sheet("Bank Statement").Range("A2").Value = #1/2/2024 3:45:00 PM#
+        excel.Sheet("Bank Statement").Range("A4").Value = #1/30/2024#
+        Host.Rules(0, 3, 5)
         excel.Reconcile()
 
-        Dim labelled = excel.Rows("Matched", 10).Where(Function(r) r(9) <> "").ToList()
-        Assert.Equal({"EQUAL AMOUNTS AND CODE 1", "EQUAL AMOUNTS AND CODE 1"}, labelled.Select(Function(r) r(9)))
-        Assert.All(labelled, Sub(r) Assert.Equal("Check 101", r(5)))
-        Assert.Equal(2, excel.Rows("Unmatched", 9).Where(Function(r) r(5) = "Deposit" AndAlso r(8) <> "").Count(Function(r) r(6) = "500" OrElse r(7) = "500"))
+        Dim status = excel.Rows("Matched", 10).Select(Function(r) r(5) & "|" & r(8) & "|" & r(9)).OrderBy(Function(r) r)
+        Assert.Equal({"Bank fee|BS|", "Check 101|BS|EQUAL AMOUNTS AND CODE 1", "Check 101|GL|EQUAL AMOUNTS AND CODE 1", "Check 102|GL|",
+                      "Deposit|BS|EQUAL AMOUNTS AND DATE 1", "Deposit|GL|", "Deposit|GL|EQUAL AMOUNTS AND DATE 1"}, status)
+        Assert.Equal("1/2/2024", excel.Rows("Matched", 10).Single(Function(r) r(5) = "Deposit" AndAlso r(8) = "BS")(0))
     End Sub
 
     <Fact>
