@@ -84,7 +84,7 @@ Partial Module Conciliar
             ' Runs after the columns shift left. Deleting J:L moves the old M to J, so K:M now
             ' holds the old N, O and P.
             ws.Columns("K:M").Delete()
-            s2.Columns("J:N").Delete()
+            s2.Columns("J:O").Delete()
 
             Exit While
 

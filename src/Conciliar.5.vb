@@ -3,8 +3,8 @@ Imports Excel = Microsoft.Office.Interop.Excel
 Partial Module Conciliar
     ''' <summary>
     ''' Runs the three matching steps and sets parametrohabilitar to True only when options 1 to 7
-    ''' are all off and at least one of 8 to 10 is on. With 8 to 10 all off, the flag keeps its
-    ''' earlier value.
+    ''' are all off and at least one of 8 to 10 is on; otherwise it is set to False, so a flag left by
+    ''' an earlier run does not skip this run's one-to-one matching.
     ''' </summary>
     Public Sub Habilitar()
 
@@ -16,9 +16,7 @@ Partial Module Conciliar
                 SumandoConFechas()
                 parametrohabilitar = True
             Else
-                If parametro8 = True Or parametro9 = True Or parametro10 = True Then
-                    parametrohabilitar = False
-                End If
+                parametrohabilitar = False
             End If
             Exit Sub
         Loop

@@ -41,6 +41,25 @@ Public Class ReconcileTests
     End Sub
 
     <Fact>
+    Public Sub PartialAmountsMatchOnEqualDates()
+        Dim excel As New Host()
+        excel.Sheet("General Ledger").Range("A4").Value = #1/5/2024#
+        excel.Sheet("Bank Statement").Range("A3").Value = #1/5/2024#
+        excel.Sheet("Bank Statement").Range("G3").Value = 275
+        Host.Rules(0, 10)
+        excel.Reconcile()
+
+        Assert.Equal({"Check 101|BS", "Check 101|GL", "Check 102|GL"}, excel.Rows("Matched", 10).Where(Function(r) r(9) = "PARTIAL WITH EQUAL DATES 1").Select(Function(r) r(5) & "|" & r(8)).OrderBy(Function(r) r))
+        Assert.Equal(4, excel.Rows("Unmatched", 10).Where(Function(r) r(8) <> "" AndAlso r(9) = "").Count())
+        Assert.Equal(0.0, CDbl(excel.Sheet("Unmatched").Application.WorksheetFunction.CountA(excel.Sheet("Unmatched").Columns("J"))))
+
+        Dim later As New Host()
+        Host.Rules(0, 6)
+        later.Reconcile()
+        Assert.Equal(4, later.Rows("Matched", 10).Where(Function(r) r(9) <> "").Count())
+    End Sub
+
+    <Fact>
     Public Sub TolerancePassesMatchCloseAmountsAndMarkSmallOnes()
         Dim excel As New Host()
         excel.Sheet("Bank Statement").Range("H2").Value = 500.4
