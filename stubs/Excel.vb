@@ -540,7 +540,6 @@ Namespace Microsoft.Office.Interop.Excel
             Catch ex As Exception
                 Return "#VALUE!"
             End Try
-            If TypeOf v Is String AndAlso Not cell.HasFormula AndAlso cell.DataType = XLDataType.Number Then Return Double.Parse(CStr(v), CultureInfo.InvariantCulture)
             If TypeOf v Is TimeSpan Then Return CType(v, TimeSpan).TotalDays
             If IsNumeric(v) AndAlso Not TypeOf v Is String Then Return CDbl(v)
             Return v
