@@ -97,7 +97,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
         Public ReadOnly Property Selection As Object
             Get
-                Return Sheet.Selection
+                Return Sheet.Selected
             End Get
         End Property
         Public ReadOnly Property Cells As Range
@@ -225,7 +225,6 @@ Namespace Microsoft.Office.Interop.Excel
         Friend ReadOnly Book As Workbook
         Friend ReadOnly Xl As IXLWorksheet
         Friend Selected As XRange
-        Friend Active As XRange
         Friend FilterRange As XRange
         Friend ReadOnly FilterHidden As New List(Of Integer)
         Public ReadOnly Property Sort As Sort
@@ -299,12 +298,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Friend ReadOnly Property ActiveCell As XRange
             Get
-                Return If(Active, New XRange(Me, Selected.R1, Selected.C1, Selected.R1, Selected.C1))
-            End Get
-        End Property
-        Friend ReadOnly Property Selection As XRange
-            Get
-                Return Selected
+                Return New XRange(Me, Selected.R1, Selected.C1, Selected.R1, Selected.C1)
             End Get
         End Property
 
@@ -562,13 +556,13 @@ Namespace Microsoft.Office.Interop.Excel
             End If
         End Sub
 
+        '''<summary>Selects the range; its top left cell becomes the active cell. The project activates
+        ''' single cells only, where Activate is the same.</summary>
         Public Sub [Select]()
             Sheet.Selected = Me
-            Sheet.Active = Nothing
         End Sub
         Public Sub Activate()
-            Sheet.Selected = Me
-            Sheet.Active = New Range(Sheet, R1, C1, R1, C1)
+            [Select]()
         End Sub
 
         Public Sub Copy(Optional Destination As Object = Nothing)
