@@ -4,6 +4,7 @@ Imports System.Globalization
 Imports System.Text.RegularExpressions
 Imports ClosedXML.Excel
 Imports XRange = Microsoft.Office.Interop.Excel.Range
+Imports OpenXml = DocumentFormat.OpenXml
 
 Namespace Microsoft.Office.Interop.Excel
 
@@ -142,7 +143,20 @@ Namespace Microsoft.Office.Interop.Excel
         Friend Sub New(app As Application, path As String)
             Application = app
             Me.Path = path
-            Xl = New XLWorkbook(path)
+            ' Excel reads a patternFill that leaves patternType out (as openpyxl writes the default fill) as
+            ' none. ClosedXML keeps the styles part it loaded and can't save such a fill, so none is written in.
+            Dim bytes = IO.File.ReadAllBytes(path)
+            Dim data As New IO.MemoryStream()
+            data.Write(bytes, 0, bytes.Length)
+            Using doc = OpenXml.Packaging.SpreadsheetDocument.Open(data, True)
+                Dim styles = doc.WorkbookPart.WorkbookStylesPart
+                If styles IsNot Nothing Then
+                    For Each fill In styles.Stylesheet.Descendants(Of OpenXml.Spreadsheet.PatternFill)().Where(Function(f) f.PatternType Is Nothing)
+                        fill.PatternType = OpenXml.Spreadsheet.PatternValues.None
+                    Next
+                End If
+            End Using
+            Xl = New XLWorkbook(data)
             Worksheets = New Sheets(Me)
             _active = If(Xl.Worksheets.FirstOrDefault(Function(w) w.TabActive), Xl.Worksheets.First())
         End Sub
