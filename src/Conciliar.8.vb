@@ -15,7 +15,7 @@ Partial Module Conciliar
             ' scan.
             totalfilas = formula.Max(Globals.ThisWorkbook.Worksheets("Matched").Range("A" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("B" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("C" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("D" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("E" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("F" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("G" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("H" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row, Globals.ThisWorkbook.Worksheets("Matched").Range("I" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row)
 
-            Dim contador, repeticiones, filaciclo As Long
+            Dim contador, repeticiones, filaciclo, primera As Long
 
             For i = 2 To totalfilas 'PorVerificarDEBE
                 valorCelda1 = DataSheet(i, 10).Value
@@ -34,6 +34,7 @@ Partial Module Conciliar
                             If DataSheet(j, 13).Value = Nothing Then
                                 contador = contador + 1
                             End If
+                            If repeticiones = 0 Then primera = j
                             repeticiones = repeticiones + 1
 
                         ElseIf DataSheet(j, 10).Value > valorCelda1 Then
@@ -51,17 +52,17 @@ Partial Module Conciliar
 
                 ' Highlights only groups of two or more where no row has anything in column 13.
                 If (contador >= 2) And (contador = repeticiones) Then
-                    ' The group is taken as contador rows from i. For example, i=5 and contador=3
-                    ' mark rows 5 to 7.
-                    filaciclo = contador + i - 1
-                    For j = i To filaciclo
+                    ' The group is taken as contador rows from its first counted row, which may lie
+                    ' above i. For example, primera=4 and contador=3 mark rows 4 to 6.
+                    filaciclo = contador + primera - 1
+                    For j = primera To filaciclo
                         If DataSheet(j, 7).Value <> 0 Then
                             DataSheet(j, 7).Interior.ColorIndex = 6
                         End If
                     Next
-                    ' Jumps past the group. For example, i=5 and repeticiones=3 give i=7, and Next
-                    ' resumes at 8.
-                    i = i + repeticiones - 1
+                    ' Jumps past the group. For example, primera=4 and repeticiones=3 give i=6, and
+                    ' Next resumes at 7.
+                    i = primera + repeticiones - 1
                 Else
                     ' Resumes where the inner scan stopped, because Next adds one back.
                     i = j - 1
@@ -85,6 +86,7 @@ Partial Module Conciliar
                             If DataSheet(j, 13).Value = Nothing Then
                                 contador = contador + 1
                             End If
+                            If repeticiones = 0 Then primera = j
                             repeticiones = repeticiones + 1
 
                         ElseIf DataSheet(j, 10).Value > valorCelda1 Then
@@ -97,13 +99,13 @@ Partial Module Conciliar
                 Next
 
                 If (contador >= 2) And (contador = repeticiones) Then
-                    filaciclo = contador + i - 1
-                    For j = i To filaciclo
+                    filaciclo = contador + primera - 1
+                    For j = primera To filaciclo
                         If DataSheet(j, 8).Value <> 0 Then
                             DataSheet(j, 8).Interior.ColorIndex = 6
                         End If
                     Next
-                    i = i + repeticiones - 1
+                    i = primera + repeticiones - 1
                 Else
                     i = j - 1
                 End If

@@ -78,6 +78,22 @@ Public Class ReconcileTests
     End Sub
 
     <Fact>
+    Public Sub HighlightingMarksTheRowsOfEachGroupWithinTolerance()
+        Dim excel As New Host()
+        For Each row In {"General Ledger|G6|10", "General Ledger|G7|10.04", "General Ledger|G8|10.08", "Bank Statement|H5|30", "Bank Statement|H6|30.04", "Bank Statement|H7|30.08"}
+            Dim cells = row.Split("|"c)
+            excel.Sheet(cells(0)).Range(cells(1)).Value = CDbl(cells(2))
+        Next
+        Host.Rules(0.05, 6, 12)
+        excel.Reconcile()
+
+        Dim matched = excel.Sheet("Matched")
+        Dim yellow = Function(c As String) Enumerable.Range(2, excel.Rows("Matched", 10).Count).Where(Function(r) CInt(matched.Range(c & r).Interior.ColorIndex) = 6).Select(Function(r) Host.Text(matched.Range(c & r).Value))
+        Assert.Equal({"10", "10.04", "10.08"}, yellow("G"))
+        Assert.Equal({"30", "30.04", "30.08"}, yellow("H"))
+    End Sub
+
+    <Fact>
     Public Sub FailedChecksStopTheRunBeforeAnySheetIsMade()
         Dim cases = New Dictionary(Of String, Action(Of Host)) From {
             {"Select some matching rule.", Sub(h) Host.Rules(0)},
