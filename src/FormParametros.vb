@@ -33,14 +33,15 @@ Public Class FormParametros
     End Sub
 
     ''' <summary>
-    ''' An empty box counts as zero. Values outside 0 to 1 inclusive are rejected, so 0.5 passes and
-    ''' 1.5 does not.
+    ''' An empty box counts as zero. Text that is not a number, such as a lone separator, and values
+    ''' outside 0 to 1 inclusive are rejected, so 0.5 passes and 1.5 does not.
     ''' </summary>
     Private Sub TextBoxTolerancia_Validating(sender As Object, e As CancelEventArgs) Handles TextBoxTolerancia.Validating
         If parametro.TextBoxTolerancia.Text = "" Then
             ValorTolerancia = 0
-        Else
-            ValorTolerancia = Double.Parse(parametro.TextBoxTolerancia.Text) 'change into number
+        ElseIf Not Double.TryParse(parametro.TextBoxTolerancia.Text, ValorTolerancia) Then 'change into number
+            MsgBox("Enter only numeric values.", vbExclamation)
+            e.Cancel = True
         End If
         If ValorTolerancia > 1 Or ValorTolerancia < 0 Then
             MsgBox("Tolerance amount must be greater than or equal to ZERO and less than or equal to ONE.", vbExclamation) 'Do validation checking value range
@@ -182,10 +183,11 @@ Public Class FormParametros
 
     ''' <summary>
     ''' Text1 stores the parsed value without rounding, while ValorTolerancia is rounded. For
-    ''' example, 0.456 is saved as 0.456 but used as 0.46.
+    ''' example, 0.456 is saved as 0.456 but used as 0.46. A box left empty or without a number
+    ''' counts as zero.
     ''' </summary>
     Private Sub FormParametros_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        If parametro.TextBoxTolerancia.Text = "" Then
+        If Not Double.TryParse(parametro.TextBoxTolerancia.Text, ValorTolerancia) Then
             ValorTolerancia = 0
             parametro.TextBoxTolerancia.Text = "0.00"
             My.Settings.Text1 = Double.Parse(TextBoxTolerancia.Text)
@@ -221,9 +223,9 @@ Public Class FormParametros
             parametrohabilitarresaltar = False
         End If
         TextBoxTolerancia.Text = My.Settings.Text1.ToString
-        ' Val reads the stored number back and shows it with two decimals and thousands grouping,
-        ' so 0.5 appears as "0.50".
-        TextBoxTolerancia.Text = Format(Val(TextBoxTolerancia.Text), "#,##0.00")
+        ' CDbl reads the stored number back in the culture that wrote it and shows it with two
+        ' decimals and thousands grouping, so 0.5 appears as "0.50".
+        TextBoxTolerancia.Text = Format(CDbl(TextBoxTolerancia.Text), "#,##0.00")
     End Sub
 
 

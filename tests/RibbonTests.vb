@@ -37,12 +37,28 @@ Public Class RibbonTests
         Assert.True(Bank_Reconciliation.My.MySettings.Default.Check6)
         Assert.Equal(0.5, Bank_Reconciliation.My.MySettings.Default.Text1)
         Assert.Equal(Tuple.Create(True, 0.5), Host.RuleSixAndTolerance())
+
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Dim shown As String = Nothing
+        Try
+            excel.Press(excel.Ribbon.ButtonParametros,
+                       Sub(form)
+                           shown = Host.Control(Of TextBox)(form, "TextBoxTolerancia").Text
+                           Host.Control(Of Button)(form, "ButtonAceptar").PerformClick()
+                       End Sub)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal("0,50", shown)
+        Assert.Equal(0.5, Bank_Reconciliation.My.MySettings.Default.Text1)
     End Sub
 
     <Fact>
     Public Sub ToleranceBoxRefusesLettersAndAmountsAboveOne()
         Dim excel As New Host()
         Dim focused As Boolean
+        Dim closed As String = Nothing
         excel.Press(excel.Ribbon.ButtonParametros,
                    Sub(form)
                        Dim box = Host.Control(Of TextBox)(form, "TextBoxTolerancia")
@@ -52,12 +68,18 @@ Public Class RibbonTests
                        box.Focus()
                        Host.Control(Of Button)(form, "ButtonAceptar").Focus()
                        focused = form.ActiveControl Is box
-                       box.Text = "0"
+                       box.Text = "."
+                       box.Focus()
+                       Host.Control(Of Button)(form, "ButtonAceptar").Focus()
+                       focused = focused And form.ActiveControl Is box
+                       form.Close() ' refused by the box, which closing counts as zero
+                       closed = box.Text
                        Host.Control(Of Button)(form, "ButtonCancelar").PerformClick()
                    End Sub)
 
-        Assert.Equal({"Enter only numeric values.", "Tolerance amount must be greater than or equal to ZERO and less than or equal to ONE."}, excel.Messages)
+        Assert.Equal({"Enter only numeric values.", "Tolerance amount must be greater than or equal to ZERO and less than or equal to ONE.", "Enter only numeric values.", "Enter only numeric values."}, excel.Messages)
         Assert.True(focused)
+        Assert.Equal("0.00", closed)
     End Sub
 
 End Class
