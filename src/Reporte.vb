@@ -438,8 +438,9 @@ Partial Module Reporte
                 If i > totalfilas Then Exit For
                 ' This removes offsetting rows, where Debit equals Credit and neither is zero. For
                 ' example, Debit 150 and Credit 150 is deleted, while 150 and 40 is kept and is
-                ' caught later by the both-columns check. Zero pairs are left for the next pass.
-                If Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value = Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value And Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value <> 0 And Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value <> 0 Then
+                ' caught later by the both-columns check. Zero pairs are left for the next pass,
+                ' and text, which is never compared with zero, for the text pass.
+                If VarType(Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value) <> vbString AndAlso Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value = Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value AndAlso Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value <> 0 AndAlso Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value <> 0 Then
                     seleccion = Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 1)
                     seleccion.EntireRow.Delete()
                 End If
@@ -453,8 +454,8 @@ Partial Module Reporte
                 If i > totalfilas Then Exit For
                 ' In this late-bound comparison a blank cell compares equal to 0. So this removes
                 ' rows where both amounts are 0, both are blank, or one is blank and the other is
-                ' 0.
-                If Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value = 0 And Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value = 0 Then
+                ' 0. A Debit that is text is not compared and is left for the text pass.
+                If VarType(Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value) <> vbString AndAlso Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 7).Value = 0 AndAlso Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 8).Value = 0 Then
                     seleccion = Globals.ThisWorkbook.Worksheets("Unmatched").Cells(i, 1)
                     seleccion.EntireRow.Delete()
                 End If

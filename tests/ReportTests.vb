@@ -5,6 +5,9 @@ Public Class ReportTests
         Dim excel As New Host()
         Host.Rules(0, 6)
         excel.Reconcile()
+        For c = 1 To 9 ' a repeated header line below the unmatched rows
+            excel.Sheet("Unmatched").Cells(5, c).Value = excel.Sheet("Unmatched").Cells(1, c).Value
+        Next
         excel.Press(excel.Ribbon.ButtonReporte)
 
         Assert.Empty(excel.Messages)
