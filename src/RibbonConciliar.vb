@@ -115,8 +115,7 @@ Public Class RibbonConciliar
     End Sub
 
     ''' <summary>
-    ''' Here the settings are restored after the Try, not in a Finally. They come back only when
-    ''' LimpiarLibro succeeds or fails with one of the two caught types.
+    ''' The Finally block restores the settings whatever LimpiarLibro raises.
     ''' </summary>
     Private Sub ButtonLimpiar_Click(sender As Object, e As RibbonControlEventArgs) Handles ButtonLimpiar.Click
         Globals.ThisWorkbook.Application.ScreenUpdating = False
@@ -129,11 +128,12 @@ Public Class RibbonConciliar
             Call FaltaHojas()
         Catch ex As TypeInitializationException
             Call FaltaHojas()
+        Finally
+            Globals.ThisWorkbook.Application.ScreenUpdating = True
+            Globals.ThisWorkbook.Application.Calculation = Excel.XlCalculation.xlCalculationAutomatic
+            Globals.ThisWorkbook.Application.EnableEvents = True
+            Globals.ThisWorkbook.Application.DisplayAlerts = True
         End Try
-        Globals.ThisWorkbook.Application.ScreenUpdating = True
-        Globals.ThisWorkbook.Application.Calculation = Excel.XlCalculation.xlCalculationAutomatic
-        Globals.ThisWorkbook.Application.EnableEvents = True
-        Globals.ThisWorkbook.Application.DisplayAlerts = True
     End Sub
 
     Private Sub ButtonLimpiarHoja_Click(sender As Object, e As RibbonControlEventArgs) Handles ButtonLimpiarHoja.Click
@@ -147,11 +147,12 @@ Public Class RibbonConciliar
             Call FaltaHojas()
         Catch ex As TypeInitializationException
             Call FaltaHojas()
+        Finally
+            Globals.ThisWorkbook.Application.ScreenUpdating = True
+            Globals.ThisWorkbook.Application.Calculation = Excel.XlCalculation.xlCalculationAutomatic
+            Globals.ThisWorkbook.Application.EnableEvents = True
+            Globals.ThisWorkbook.Application.DisplayAlerts = True
         End Try
-        Globals.ThisWorkbook.Application.ScreenUpdating = True
-        Globals.ThisWorkbook.Application.Calculation = Excel.XlCalculation.xlCalculationAutomatic
-        Globals.ThisWorkbook.Application.EnableEvents = True
-        Globals.ThisWorkbook.Application.DisplayAlerts = True
     End Sub
 
     Private Sub ButtonEliminarFilas_Click(sender As Object, e As RibbonControlEventArgs) Handles ButtonEliminarFilas.Click
@@ -159,13 +160,14 @@ Public Class RibbonConciliar
         Globals.ThisWorkbook.Application.Calculation = Excel.XlCalculation.xlCalculationManual
         Globals.ThisWorkbook.Application.EnableEvents = False
         Globals.ThisWorkbook.Application.DisplayAlerts = False
-        ' No exception handling here, so an error from EliminarFilasVacias skips the restore lines
-        ' that follow.
-        Call EliminarFilasVacias()
-        Globals.ThisWorkbook.Application.ScreenUpdating = True
-        Globals.ThisWorkbook.Application.Calculation = Excel.XlCalculation.xlCalculationAutomatic
-        Globals.ThisWorkbook.Application.EnableEvents = True
-        Globals.ThisWorkbook.Application.DisplayAlerts = True
+        Try
+            Call EliminarFilasVacias()
+        Finally
+            Globals.ThisWorkbook.Application.ScreenUpdating = True
+            Globals.ThisWorkbook.Application.Calculation = Excel.XlCalculation.xlCalculationAutomatic
+            Globals.ThisWorkbook.Application.EnableEvents = True
+            Globals.ThisWorkbook.Application.DisplayAlerts = True
+        End Try
     End Sub
 
     ''' <summary>

@@ -47,6 +47,11 @@ Public Class PrepareTests
         Assert.Equal({"Deposit|500|0", "Check 101|0|200", "Check 102|0|75", "Deposit|120|0"}, excel.Rows("General Ledger", 9).Select(Function(r) String.Join("|", r(5), r(6), r(7))))
         Assert.False(CBool(ledger.Range("A3").EntireRow.Hidden))
         Assert.False(CBool(ledger.AutoFilterMode))
+
+        ledger.Range("G2").Value = "n/a"
+        Assert.ThrowsAny(Of Exception)(Sub() excel.Press(excel.Ribbon.ButtonEliminarFilas))
+        Dim app = ledger.Application
+        Assert.Equal({True, True, True, True}, {app.ScreenUpdating, app.EnableEvents, app.DisplayAlerts, app.Calculation = Microsoft.Office.Interop.Excel.XlCalculation.xlCalculationAutomatic})
     End Sub
 
 End Class
