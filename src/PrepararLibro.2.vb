@@ -181,8 +181,7 @@ Partial Module PrepararLibro
                                 Globals.ThisWorkbook.ActiveSheet.Range("K" & Globals.ThisWorkbook.Application.Rows.Count).End(XlDirection.xlUp).Row)
                 'Data Check 2
                 If totalfilas > 1 Then
-                    ' The bound comes from a fresh count after the deletions, without the nine-row
-                    ' reduction applied to the H pass below.
+                    ' The bound comes from a fresh count after the deletions.
                     For i = totalfilas To 2 Step -1
                         If i > totalfilas Then Exit For
                         If Globals.ThisWorkbook.ActiveSheet.Cells(i, 7).Value = Nothing Then
@@ -200,12 +199,11 @@ Partial Module PrepararLibro
                                 Globals.ThisWorkbook.ActiveSheet.Range("H" & Globals.ThisWorkbook.Application.Rows.Count).End(XlDirection.xlUp).Row,
                                 Globals.ThisWorkbook.ActiveSheet.Range("I" & Globals.ThisWorkbook.Application.Rows.Count).End(XlDirection.xlUp).Row,
                                 Globals.ThisWorkbook.ActiveSheet.Range("J" & Globals.ThisWorkbook.Application.Rows.Count).End(XlDirection.xlUp).Row,
-                                Globals.ThisWorkbook.ActiveSheet.Range("K" & Globals.ThisWorkbook.Application.Rows.Count).End(XlDirection.xlUp).Row) - 9
+                                Globals.ThisWorkbook.ActiveSheet.Range("K" & Globals.ThisWorkbook.Application.Rows.Count).End(XlDirection.xlUp).Row)
                 'Data Check 3
                 If totalfilas > 1 Then
-                    ' Here totalfilas is nine less than the last used row, so the bottom nine rows
-                    ' are not visited. If the last used row across A to K is 60, only rows 51 down
-                    ' to 2 get a 0 in a blank H cell, while G was filled down to row 60.
+                    ' Matched has no totals block below its rows, so H is filled down to the last
+                    ' used row, as G was.
                     For i = totalfilas To 2 Step -1
                         If i > totalfilas Then Exit For
                         If Globals.ThisWorkbook.ActiveSheet.Cells(i, 8).Value = Nothing Then
