@@ -143,7 +143,7 @@ Public Class FormParametros
             My.Settings.Check10 = False
         End If
     End Sub
-    Private Sub CheckBok11_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox11.CheckedChanged
+    Private Sub CheckBox11_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox11.CheckedChanged
         If CheckBox11.Checked = True Then
             My.Settings.Check11 = True
         Else
