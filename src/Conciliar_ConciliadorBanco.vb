@@ -8,17 +8,15 @@ Partial Module Conciliar
     Sub QuitarOrdenarNoRegularizados()
         Do While seguir = True
             Globals.ThisWorkbook.Activate()
-            Dim hojapivot_sinconciliar As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
-            Dim ultimaFila_sinconciliar As Long = hojapivot_sinconciliar.Cells(hojapivot_sinconciliar.Rows.Count, 11).End(Excel.XlDirection.xlUp).Row
+            Dim hojaconciliada As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
 
             Dim hojasinconciliar As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Unmatched")
-            Dim ultimaFila_conciliar As Long = hojasinconciliar.Cells(hojasinconciliar.Rows.Count, 9).End(Excel.XlDirection.xlUp).Row
 
             Globals.ThisWorkbook.Worksheets("Matched").Activate()
             ' Select works only on the active sheet, so each sheet is activated before its columns
             ' are selected.
-            hojapivot_sinconciliar.Columns("A:K").Select()
-            hojapivot_sinconciliar.Sort.SortFields.Clear()
+            hojaconciliada.Columns("A:K").Select()
+            hojaconciliada.Sort.SortFields.Clear()
 
             Globals.ThisWorkbook.Worksheets("Matched").Activate()
             Globals.ThisWorkbook.Worksheets("Matched").Cells(1, 1).Select

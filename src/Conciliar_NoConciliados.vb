@@ -12,7 +12,7 @@ Partial Module Conciliar
             Globals.ThisWorkbook.Activate()
 
             Dim Matched As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Matched"), Excel.Worksheet)
-            Dim range As Excel.Range = Globals.ThisWorkbook.Application.Cells
+            Dim celdas As Excel.Range = Globals.ThisWorkbook.Application.Cells
 
             ' Uses the last filled row of each of columns A to O, found by jumping up from the
             ' sheet's bottom row, so a column that ends early still counts. On an empty sheet each
@@ -22,16 +22,16 @@ Partial Module Conciliar
             Globals.ThisWorkbook.Worksheets("Matched").Copy(After:=Globals.ThisWorkbook.Sheets(Globals.ThisWorkbook.Worksheets.Count))
             Globals.ThisWorkbook.Worksheets(Globals.ThisWorkbook.Worksheets.Count).Name = "Unmatched"
 
-            Dim s2 As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Unmatched"), Excel.Worksheet)
+            Dim hojasinconciliar As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Unmatched"), Excel.Worksheet)
             ' The copy is emptied so the paste below lands on a blank sheet.
-            s2.Cells.Clear()
+            hojasinconciliar.Cells.Clear()
 
             Globals.ThisWorkbook.Worksheets("Matched").Activate()
 
             ' Field 13 is column M; the "=" criterion keeps rows where M is empty. The range is
             ' always A:O.
-            CType(Matched, Excel._Worksheet).Range(range(1, 1), range(totalfilas, 15)).AutoFilter(13, "=", Excel.XlAutoFilterOperator.xlAnd)
-            CType(Matched, Excel._Worksheet).Range(range(1, 1), range(totalfilas, 15)).Copy()
+            CType(Matched, Excel._Worksheet).Range(celdas(1, 1), celdas(totalfilas, 15)).AutoFilter(13, "=", Excel.XlAutoFilterOperator.xlAnd)
+            CType(Matched, Excel._Worksheet).Range(celdas(1, 1), celdas(totalfilas, 15)).Copy()
 
             Globals.ThisWorkbook.Worksheets("Unmatched").Activate()
             Globals.ThisWorkbook.Worksheets("Unmatched").Cells(1, 1).Select()
@@ -55,23 +55,23 @@ Partial Module Conciliar
             Globals.ThisWorkbook.Activate()
 
             Dim ws As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Matched"), Excel.Worksheet)
-            Dim s2 As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Unmatched"), Excel.Worksheet)
+            Dim hojasinconciliar As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Unmatched"), Excel.Worksheet)
 
             Globals.ThisWorkbook.Worksheets("Unmatched").Activate()
-            s2.Columns("A:O").Select()
+            hojasinconciliar.Columns("A:O").Select()
 
-            s2.Sort.SortFields.Clear()
+            hojasinconciliar.Sort.SortFields.Clear()
             ' Keys apply in the order added: J, then A, I, B, C, H, D, E.
-            s2.Sort.SortFields.Add(s2.Columns("J:J"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
-            s2.Sort.SortFields.Add(s2.Columns("A:A"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
-            s2.Sort.SortFields.Add(s2.Columns("I:I"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
-            s2.Sort.SortFields.Add(s2.Columns("B:B"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
-            s2.Sort.SortFields.Add(s2.Columns("C:C"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
-            s2.Sort.SortFields.Add(s2.Columns("H:H"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
-            s2.Sort.SortFields.Add(s2.Columns("D:D"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
-            s2.Sort.SortFields.Add(s2.Columns("E:E"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
-            With s2.Sort
-                .SetRange(s2.Columns("A:O"))
+            hojasinconciliar.Sort.SortFields.Add(hojasinconciliar.Columns("J:J"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            hojasinconciliar.Sort.SortFields.Add(hojasinconciliar.Columns("A:A"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            hojasinconciliar.Sort.SortFields.Add(hojasinconciliar.Columns("I:I"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            hojasinconciliar.Sort.SortFields.Add(hojasinconciliar.Columns("B:B"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            hojasinconciliar.Sort.SortFields.Add(hojasinconciliar.Columns("C:C"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            hojasinconciliar.Sort.SortFields.Add(hojasinconciliar.Columns("H:H"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            hojasinconciliar.Sort.SortFields.Add(hojasinconciliar.Columns("D:D"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            hojasinconciliar.Sort.SortFields.Add(hojasinconciliar.Columns("E:E"), , Excel.XlSortOrder.xlAscending, , Excel.XlSortDataOption.xlSortNormal)
+            With hojasinconciliar.Sort
+                .SetRange(hojasinconciliar.Columns("A:O"))
                 ' Row 1 is treated as a header and stays on top.
                 .Header = Excel.XlYesNoGuess.xlYes
                 .MatchCase = False
@@ -84,7 +84,7 @@ Partial Module Conciliar
             ' Runs after the columns shift left. Deleting J:L moves the old M to J, so K:M now
             ' holds the old N, O and P.
             ws.Columns("K:M").Delete()
-            s2.Columns("J:O").Delete()
+            hojasinconciliar.Columns("J:O").Delete()
 
             Exit While
 

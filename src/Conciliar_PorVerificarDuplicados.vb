@@ -7,8 +7,7 @@ Partial Module Conciliar
         ' Runs one pass only when both flags are set. Exit While ends it.
         While seguir And parametro12
             Globals.ThisWorkbook.Activate()
-            Dim DataSheet As Excel.Range = Globals.ThisWorkbook.Worksheets("Matched").Cells
-            Dim MisDatos As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
+            Dim datos As Excel.Range = Globals.ThisWorkbook.Worksheets("Matched").Cells
             Globals.ThisWorkbook.Worksheets("Matched").Activate()
 
             ' Uses the last used row across columns A to I, so a shorter column does not cut the
@@ -18,9 +17,9 @@ Partial Module Conciliar
             Dim contador, repeticiones, filaciclo, primera As Long
 
             For i = 2 To totalfilas 'PorVerificarDEBE
-                valorCelda1 = DataSheet(i, 10).Value
+                valorCelda1 = datos(i, 10).Value
 
-                ValorRepetido = DataSheet(i, 12).Value
+                ValorRepetido = datos(i, 12).Value
                 contador = 0
                 repeticiones = 0
 
@@ -29,15 +28,15 @@ Partial Module Conciliar
                 For j = i - ValorRepetido To totalfilas 'i - cantidad de veces que se repite el valor
                     If j > 1 Then
 
-                        If formula.Round(Math.Abs(DataSheet(j, 10).Value - valorCelda1), 2) <= ValorTolerancia Then
+                        If formula.Round(Math.Abs(datos(j, 10).Value - valorCelda1), 2) <= ValorTolerancia Then
 
-                            If DataSheet(j, 13).Value = Nothing Then
+                            If datos(j, 13).Value = Nothing Then
                                 contador = contador + 1
                             End If
                             If repeticiones = 0 Then primera = j
                             repeticiones = repeticiones + 1
 
-                        ElseIf DataSheet(j, 10).Value > valorCelda1 Then
+                        ElseIf datos(j, 10).Value > valorCelda1 Then
                             ' Stops at the first amount beyond the tolerance, so column 10 is
                             ' expected to be sorted ascending.
                             Exit For
@@ -56,8 +55,8 @@ Partial Module Conciliar
                     ' above i. For example, primera=4 and contador=3 mark rows 4 to 6.
                     filaciclo = contador + primera - 1
                     For j = primera To filaciclo
-                        If DataSheet(j, 7).Value <> 0 Then
-                            DataSheet(j, 7).Interior.ColorIndex = 6
+                        If datos(j, 7).Value <> 0 Then
+                            datos(j, 7).Interior.ColorIndex = 6
                         End If
                     Next
                     ' Jumps past the group. For example, primera=4 and repeticiones=3 give i=6, and
@@ -72,24 +71,24 @@ Partial Module Conciliar
 
             ' This is the same pass, marking column 8 instead of column 7.
             For i = 2 To totalfilas 'PorVerificarHABER
-                valorCelda1 = DataSheet(i, 10).Value
+                valorCelda1 = datos(i, 10).Value
 
-                ValorRepetido = DataSheet(i, 12).Value
+                ValorRepetido = datos(i, 12).Value
                 contador = 0
                 repeticiones = 0
 
                 For j = i - ValorRepetido To totalfilas 'i - cantidad de veces que se repite el valor
                     If j > 1 Then
 
-                        If formula.Round(Math.Abs(DataSheet(j, 10).Value - valorCelda1), 2) <= ValorTolerancia Then
+                        If formula.Round(Math.Abs(datos(j, 10).Value - valorCelda1), 2) <= ValorTolerancia Then
 
-                            If DataSheet(j, 13).Value = Nothing Then
+                            If datos(j, 13).Value = Nothing Then
                                 contador = contador + 1
                             End If
                             If repeticiones = 0 Then primera = j
                             repeticiones = repeticiones + 1
 
-                        ElseIf DataSheet(j, 10).Value > valorCelda1 Then
+                        ElseIf datos(j, 10).Value > valorCelda1 Then
                             Exit For
                         End If
 
@@ -101,8 +100,8 @@ Partial Module Conciliar
                 If (contador >= 2) And (contador = repeticiones) Then
                     filaciclo = contador + primera - 1
                     For j = primera To filaciclo
-                        If DataSheet(j, 8).Value <> 0 Then
-                            DataSheet(j, 8).Interior.ColorIndex = 6
+                        If datos(j, 8).Value <> 0 Then
+                            datos(j, 8).Interior.ColorIndex = 6
                         End If
                     Next
                     i = primera + repeticiones - 1

@@ -13,7 +13,7 @@ Partial Module Conciliar
         While seguir And parametro8
             Globals.ThisWorkbook.Activate()
             With Globals.ThisWorkbook.Worksheets("Matched").Cells
-                Dim Libro As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
+                Dim ws As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
                 Globals.ThisWorkbook.Worksheets("Matched").Activate()
                 Globals.ThisWorkbook.Worksheets("Matched").Range("O1").Value = "REPETIDOS"
                 ' Takes the deepest last-used row across columns A to I, so a blank tail in one
@@ -24,7 +24,7 @@ Partial Module Conciliar
                     ' Counts rows 2..totalfilas that match this row's D, E and A and have a blank
                     ' M. For example, three rows share D, E and A and one has M filled: all three
                     ' get 2.
-                    .Item(i, 15).Value = formula.CountIfs(Libro.Range(.Item(2, 4), .Item(totalfilas, 4)), .Item(i, 4).Value, Libro.Range(.Item(2, 5), .Item(totalfilas, 5)), .Item(i, 5).Value, Libro.Range(.Item(2, 1), .Item(totalfilas, 1)), .Item(i, 1).Value, Libro.Range(.Item(2, 13), .Item(totalfilas, 13)), "")
+                    .Item(i, 15).Value = formula.CountIfs(ws.Range(.Item(2, 4), .Item(totalfilas, 4)), .Item(i, 4).Value, ws.Range(.Item(2, 5), .Item(totalfilas, 5)), .Item(i, 5).Value, ws.Range(.Item(2, 1), .Item(totalfilas, 1)), .Item(i, 1).Value, ws.Range(.Item(2, 13), .Item(totalfilas, 13)), "")
                 Next
             End With
             ' The flags are not changed in the body, so without this the loop would never end.
@@ -35,22 +35,22 @@ Partial Module Conciliar
         While seguir And parametro8
             Globals.ThisWorkbook.Activate()
             With Globals.ThisWorkbook.Worksheets("Matched").Cells
-                Dim Libro As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
+                Dim ws As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
                 Globals.ThisWorkbook.Worksheets("Matched").Activate()
-                Libro.Columns("A:O").Select()
+                ws.Columns("A:O").Select()
                 ' Clears keys from any earlier sort, which would otherwise still apply.
-                Libro.Sort.SortFields.Clear()
+                ws.Sort.SortFields.Clear()
                 ' The order of Add sets precedence: M first, then D, E, A, H, B, C.
-                Libro.Sort.SortFields.Add(Libro.Columns("M:M"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal) 'FECHA
-                Libro.Sort.SortFields.Add(Libro.Columns("D:D"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
-                Libro.Sort.SortFields.Add(Libro.Columns("E:E"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
-                Libro.Sort.SortFields.Add(Libro.Columns("A:A"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
-                Libro.Sort.SortFields.Add(Libro.Columns("H:H"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
-                Libro.Sort.SortFields.Add(Libro.Columns("B:B"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
-                Libro.Sort.SortFields.Add(Libro.Columns("C:C"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
-                With Libro.Sort
+                ws.Sort.SortFields.Add(ws.Columns("M:M"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal) 'FECHA
+                ws.Sort.SortFields.Add(ws.Columns("D:D"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
+                ws.Sort.SortFields.Add(ws.Columns("E:E"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
+                ws.Sort.SortFields.Add(ws.Columns("A:A"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
+                ws.Sort.SortFields.Add(ws.Columns("H:H"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
+                ws.Sort.SortFields.Add(ws.Columns("B:B"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
+                ws.Sort.SortFields.Add(ws.Columns("C:C"), , XlSortOrder.xlAscending, , XlSortDataOption.xlSortNormal)
+                With ws.Sort
                     ' Includes column O so the counts move with their rows.
-                    .SetRange(Libro.Columns("A:O"))
+                    .SetRange(ws.Columns("A:O"))
                     ' Keeps row 1, which holds the O1 header, out of the sort.
                     .Header = XlYesNoGuess.xlYes
                     .MatchCase = False

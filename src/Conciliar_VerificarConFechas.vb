@@ -30,10 +30,10 @@ Partial Module Conciliar
             FilaInicial = Globals.ThisWorkbook.Worksheets("Matched").Range("M" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row + 1
 
             y = 1
-            Dim sumaglbank As Double
-            Dim sumabsbank As Double
-            Dim sumagl As Double
-            Dim sumabs As Double
+            Dim creditosGL As Double
+            Dim debitosBS As Double
+            Dim debitosGL As Double
+            Dim creditosBS As Double
 
 
             For i = FilaInicial To totalfilas
@@ -47,21 +47,21 @@ Partial Module Conciliar
                     ' once.
                     For j = i To i + ValorRepetido - 1
 
-                        sumabsbank = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "BS",
+                        debitosBS = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "BS",
                         ws.Range(Datos.Item(i, 7), Datos.Item(i + ValorRepetido - 1, 7)))
-                        sumaglbank = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "GL",
+                        creditosGL = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "GL",
                         ws.Range(Datos.Item(i, 8), Datos.Item(i + ValorRepetido - 1, 8)))
 
-                        sumabs = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "BS",
+                        creditosBS = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "BS",
                         ws.Range(Datos.Item(i, 8), Datos.Item(i + ValorRepetido - 1, 8)))
-                        sumagl = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "GL",
+                        debitosGL = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "GL",
                         ws.Range(Datos.Item(i, 7), Datos.Item(i + ValorRepetido - 1, 7)))
 
                         ' A group balances when (GL in G - GL in H) - (BS in H - BS in G) rounds
                         ' to zero, for example a GL row with 250 in G and a BS row with 250 in H.
                         ' Rounding to cents absorbs floating-point residue, and the second clause
                         ' rejects groups whose sums are all zero or negative.
-                        If Math.Round(Math.Abs((sumagl - sumaglbank) - (sumabs - sumabsbank)), 2) = 0 And (sumagl > 0 Or sumaglbank > 0 Or sumabsbank > 0 Or sumabs > 0) Then
+                        If Math.Round(Math.Abs((debitosGL - creditosGL) - (creditosBS - debitosBS)), 2) = 0 And (debitosGL > 0 Or creditosGL > 0 Or debitosBS > 0 Or creditosBS > 0) Then
 
                             ws.Range(Datos.Item(i, 13), Datos.Item(i + ValorRepetido - 1, 13)).Value = "PARTIAL WITH EQUAL DATES " & y
                             y = y + 1
@@ -105,17 +105,17 @@ Partial Module Conciliar
                     If ValorRepetido >= 2 Then
                         For j = i To i + ValorRepetido - 1
 
-                            sumabsbank = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "BS",
+                            debitosBS = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "BS",
                             ws.Range(Datos.Item(i, 7), Datos.Item(i + ValorRepetido - 1, 7)))
-                            sumaglbank = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "GL",
+                            creditosGL = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "GL",
                             ws.Range(Datos.Item(i, 8), Datos.Item(i + ValorRepetido - 1, 8)))
 
-                            sumabs = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "BS",
+                            creditosBS = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "BS",
                             ws.Range(Datos.Item(i, 8), Datos.Item(i + ValorRepetido - 1, 8)))
-                            sumagl = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "GL",
+                            debitosGL = formula.SumIf(ws.Range(Datos.Item(i, 9), Datos.Item(i + ValorRepetido - 1, 9)), "GL",
                             ws.Range(Datos.Item(i, 7), Datos.Item(i + ValorRepetido - 1, 7)))
 
-                            If Math.Round(Math.Abs((sumagl - sumaglbank) - (sumabs - sumabsbank)), 2) <= ValorTolerancia And (sumagl > 0 Or sumaglbank > 0 Or sumabsbank > 0 Or sumabs > 0) Then
+                            If Math.Round(Math.Abs((debitosGL - creditosGL) - (creditosBS - debitosBS)), 2) <= ValorTolerancia And (debitosGL > 0 Or creditosGL > 0 Or debitosBS > 0 Or creditosBS > 0) Then
 
                                 ws.Range(Datos.Item(i, 13), Datos.Item(i + ValorRepetido - 1, 13)).Value = "PARTIAL WITH EQUAL DATES WITH AMOUNTS WITH TOLERANCE " & y
                                 y = y + 1

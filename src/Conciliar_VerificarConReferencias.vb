@@ -10,9 +10,9 @@ Partial Module Conciliar
             'Verificacion de sumandos por referencias
 
             Globals.ThisWorkbook.Activate()
-            Dim datos6 As Excel.Range = Globals.ThisWorkbook.Worksheets("Matched").Cells
-            Dim libro8 As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
-            Dim Sumando1, Sumando2, Sumando3, Sumando4 As Double
+            Dim datos As Excel.Range = Globals.ThisWorkbook.Worksheets("Matched").Cells
+            Dim ws As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
+            Dim creditosBS, debitosGL, debitosBS, creditosGL As Double
             Globals.ThisWorkbook.Worksheets("Matched").Activate()
             totalfilas = Globals.ThisWorkbook.Worksheets("Matched").Range("G" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row()
             ' Rows up to the last filled cell in column M count as already labelled, so the scan
@@ -23,7 +23,7 @@ Partial Module Conciliar
             For i = i To totalfilas
                 ' Column O holds the group size, and the group takes that many consecutive rows
                 ' starting at row i.
-                ValorRepetido = datos6.Item(i, 15).Value
+                ValorRepetido = datos.Item(i, 15).Value
 
                 If ValorRepetido >= 2 Then
 
@@ -31,27 +31,27 @@ Partial Module Conciliar
                     For j = i To (i + ValorRepetido - 1)
 
                         'Sumandos del Codigo y Referencia iguales en Sistema y Banco
-                        Sumando3 = formula.SumIf(libro8.Range(datos6(i, 9), datos6(i + ValorRepetido - 1, 9)), "BS", libro8.Range(datos6(i, 7), datos6(i + ValorRepetido - 1, 7)))
-                        Sumando4 = formula.SumIf(libro8.Range(datos6(i, 9), datos6(i + ValorRepetido - 1, 9)), "GL", libro8.Range(datos6(i, 8), datos6(i + ValorRepetido - 1, 8)))
+                        debitosBS = formula.SumIf(ws.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "BS", ws.Range(datos(i, 7), datos(i + ValorRepetido - 1, 7)))
+                        creditosGL = formula.SumIf(ws.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "GL", ws.Range(datos(i, 8), datos(i + ValorRepetido - 1, 8)))
 
                         'sumandos del Codigo y Referencia iguales pero rotados en Sistema y Banco
 
-                        Sumando1 = formula.SumIf(libro8.Range(datos6(i, 9), datos6(i + ValorRepetido - 1, 9)), "BS", libro8.Range(datos6(i, 8), datos6(i + ValorRepetido - 1, 8)))
+                        creditosBS = formula.SumIf(ws.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "BS", ws.Range(datos(i, 8), datos(i + ValorRepetido - 1, 8)))
                         ' A group balances when the GL column G minus column H equals the BS
                         ' column H minus column G. For example, a BS row with G=100 and a GL row
                         ' with H=100 give -100 on each side.
-                        Sumando2 = formula.SumIf(libro8.Range(datos6(i, 9), datos6(i + ValorRepetido - 1, 9)), "GL", libro8.Range(datos6(i, 7), datos6(i + ValorRepetido - 1, 7)))
+                        debitosGL = formula.SumIf(ws.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "GL", ws.Range(datos(i, 7), datos(i + ValorRepetido - 1, 7)))
 
                         'Comparacion de resultado
 
-                        If Math.Round(Math.Abs(Sumando2 - Sumando4 - (Sumando1 - Sumando3)), 2) = 0 And (Sumando2 > 0 Or Sumando4 > 0 Or Sumando3 > 0 Or Sumando1 > 0) Then
+                        If Math.Round(Math.Abs(debitosGL - creditosGL - (creditosBS - debitosBS)), 2) = 0 And (debitosGL > 0 Or creditosGL > 0 Or debitosBS > 0 Or creditosBS > 0) Then
 
-                            libro8.Range(datos6(i, 13), datos6(i + ValorRepetido - 1, 13)).Value = "PARTIAL WITH EQUAL CODE AND REFERENCE " & y
+                            ws.Range(datos(i, 13), datos(i + ValorRepetido - 1, 13)).Value = "PARTIAL WITH EQUAL CODE AND REFERENCE " & y
                             y = y + 1
 
                             ' Colour indexes 1 to 56 cover Excel's palette, but they are drawn at
                             ' random, so two groups can get the same colour.
-                            libro8.Range(datos6(i, 13), datos6(i + ValorRepetido - 1, 13)).Interior.ColorIndex = formula.RandBetween(1, 56)
+                            ws.Range(datos(i, 13), datos(i + ValorRepetido - 1, 13)).Interior.ColorIndex = formula.RandBetween(1, 56)
                             ' The loop jumps to the group's last row whether or not it matched, so
                             ' Next lands on the first row of the following group.
                             i = (i + ValorRepetido - 1)
@@ -82,32 +82,32 @@ Partial Module Conciliar
                 y = 1
 
                 For i = i To totalfilas
-                    ValorRepetido = datos6.Item(i, 15).Value
+                    ValorRepetido = datos.Item(i, 15).Value
 
                     If ValorRepetido >= 2 Then
 
                         For j = i To (i + ValorRepetido - 1)
 
                             'Sumandos del Codigo y Referencia iguales en Sistema y Banco
-                            Sumando3 = formula.SumIf(libro8.Range(datos6(i, 9), datos6(i + ValorRepetido - 1, 9)), "BS", libro8.Range(datos6(i, 7), datos6(i + ValorRepetido - 1, 7)))
-                            Sumando4 = formula.SumIf(libro8.Range(datos6(i, 9), datos6(i + ValorRepetido - 1, 9)), "GL", libro8.Range(datos6(i, 8), datos6(i + ValorRepetido - 1, 8)))
+                            debitosBS = formula.SumIf(ws.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "BS", ws.Range(datos(i, 7), datos(i + ValorRepetido - 1, 7)))
+                            creditosGL = formula.SumIf(ws.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "GL", ws.Range(datos(i, 8), datos(i + ValorRepetido - 1, 8)))
 
                             'sumandos del Codigo y Referencia iguales pero rotados en Sistema y Banco
 
-                            Sumando1 = formula.SumIf(libro8.Range(datos6(i, 9), datos6(i + ValorRepetido - 1, 9)), "BS", libro8.Range(datos6(i, 8), datos6(i + ValorRepetido - 1, 8)))
+                            creditosBS = formula.SumIf(ws.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "BS", ws.Range(datos(i, 8), datos(i + ValorRepetido - 1, 8)))
                             ' The difference is rounded to 2 decimals before the comparison. With
                             ' a tolerance of 0.05, a difference of 0.051 rounds to 0.05 and is
                             ' accepted.
-                            Sumando2 = formula.SumIf(libro8.Range(datos6(i, 9), datos6(i + ValorRepetido - 1, 9)), "GL", libro8.Range(datos6(i, 7), datos6(i + ValorRepetido - 1, 7)))
+                            debitosGL = formula.SumIf(ws.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "GL", ws.Range(datos(i, 7), datos(i + ValorRepetido - 1, 7)))
 
                             'Comparacion de resultado
 
-                            If Math.Round(Math.Abs(Sumando2 - Sumando4 - (Sumando1 - Sumando3)), 2) <= ValorTolerancia And (Sumando2 > 0 Or Sumando4 > 0 Or Sumando3 > 0 Or Sumando1 > 0) Then
+                            If Math.Round(Math.Abs(debitosGL - creditosGL - (creditosBS - debitosBS)), 2) <= ValorTolerancia And (debitosGL > 0 Or creditosGL > 0 Or debitosBS > 0 Or creditosBS > 0) Then
 
-                                libro8.Range(datos6(i, 13), datos6(i + ValorRepetido - 1, 13)).Value = "PARTIAL WITH EQUAL CODE AND REFERENCE AND AMOUNTS WITH TOLERANCE " & y
+                                ws.Range(datos(i, 13), datos(i + ValorRepetido - 1, 13)).Value = "PARTIAL WITH EQUAL CODE AND REFERENCE AND AMOUNTS WITH TOLERANCE " & y
                                 y = y + 1
 
-                                libro8.Range(datos6(i, 13), datos6(i + ValorRepetido - 1, 13)).Interior.ColorIndex = formula.RandBetween(1, 56)
+                                ws.Range(datos(i, 13), datos(i + ValorRepetido - 1, 13)).Interior.ColorIndex = formula.RandBetween(1, 56)
                                 i = (i + ValorRepetido - 1)
                                 Exit For
                             Else
@@ -131,22 +131,22 @@ Partial Module Conciliar
             'Ordena la conciliacion
 
             Globals.ThisWorkbook.Activate()
-            Dim libro6 As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
+            Dim ws As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
             Globals.ThisWorkbook.Worksheets("Matched").Activate()
-            libro6.Columns("A:O").Select()
+            ws.Columns("A:O").Select()
             ' Clearing is needed because sort fields stay on the sheet and would add to this
             ' sort's keys. Keys take priority in the order they are added.
-            libro6.Sort.SortFields.Clear()
-            libro6.Sort.SortFields.Add(Key:=libro6.Columns("J:J"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
-            libro6.Sort.SortFields.Add(Key:=libro6.Columns("K:K"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlDescending, DataOption:=XlSortDataOption.xlSortNormal)
-            libro6.Sort.SortFields.Add(Key:=libro6.Columns("A:A"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlDescending, DataOption:=XlSortDataOption.xlSortNormal)
-            libro6.Sort.SortFields.Add(Key:=libro6.Columns("B:B"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlDescending, DataOption:=XlSortDataOption.xlSortNormal)
-            libro6.Sort.SortFields.Add(Key:=libro6.Columns("C:C"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlDescending, DataOption:=XlSortDataOption.xlSortNormal)
-            libro6.Sort.SortFields.Add(Key:=libro6.Columns("H:H"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
-            libro6.Sort.SortFields.Add(Key:=libro6.Columns("D:D"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
-            libro6.Sort.SortFields.Add(Key:=libro6.Columns("E:E"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
-            With libro6.Sort
-                .SetRange(libro6.Columns("A:O"))
+            ws.Sort.SortFields.Clear()
+            ws.Sort.SortFields.Add(Key:=ws.Columns("J:J"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+            ws.Sort.SortFields.Add(Key:=ws.Columns("K:K"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlDescending, DataOption:=XlSortDataOption.xlSortNormal)
+            ws.Sort.SortFields.Add(Key:=ws.Columns("A:A"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlDescending, DataOption:=XlSortDataOption.xlSortNormal)
+            ws.Sort.SortFields.Add(Key:=ws.Columns("B:B"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlDescending, DataOption:=XlSortDataOption.xlSortNormal)
+            ws.Sort.SortFields.Add(Key:=ws.Columns("C:C"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlDescending, DataOption:=XlSortDataOption.xlSortNormal)
+            ws.Sort.SortFields.Add(Key:=ws.Columns("H:H"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+            ws.Sort.SortFields.Add(Key:=ws.Columns("D:D"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+            ws.Sort.SortFields.Add(Key:=ws.Columns("E:E"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+            With ws.Sort
+                .SetRange(ws.Columns("A:O"))
                 .Header = XlYesNoGuess.xlYes
                 .MatchCase = False
                 .Orientation = XlSortOrientation.xlSortColumns

@@ -8,7 +8,7 @@ Partial Module Conciliar
             'Evaluar los Sumandos faltantes que coincidan en montos sumados, Referencia y fechas Para Marcar.
             Globals.ThisWorkbook.Activate()
 
-            Dim rrb As Excel.Range = Globals.ThisWorkbook.Worksheets("Matched").Cells
+            Dim datos As Excel.Range = Globals.ThisWorkbook.Worksheets("Matched").Cells
             Dim wsOperacion As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
 
             Globals.ThisWorkbook.Worksheets("Matched").Activate()
@@ -22,24 +22,24 @@ Partial Module Conciliar
             For i = primerafila To totalfilas
                 ' Column O holds the group size. A group takes that many consecutive rows starting
                 ' at i, and only groups of two or more are checked.
-                ValorRepetido = rrb(i, 15).Value
+                ValorRepetido = datos(i, 15).Value
                 If ValorRepetido >= 2 Then
                     For j = i To i + ValorRepetido - 1
-                        Dim Debitos As Double = formula.SumIf(wsOperacion.Range(rrb(i, 9), rrb(i + ValorRepetido - 1, 9)), "BS", wsOperacion.Range(rrb(i, 7), rrb(i + ValorRepetido - 1, 7)))
-                        Dim Creditos As Double = formula.SumIf(wsOperacion.Range(rrb(i, 9), rrb(i + ValorRepetido - 1, 9)), "GL", wsOperacion.Range(rrb(i, 8), rrb(i + ValorRepetido - 1, 8)))
+                        Dim debitosBS As Double = formula.SumIf(wsOperacion.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "BS", wsOperacion.Range(datos(i, 7), datos(i + ValorRepetido - 1, 7)))
+                        Dim creditosGL As Double = formula.SumIf(wsOperacion.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "GL", wsOperacion.Range(datos(i, 8), datos(i + ValorRepetido - 1, 8)))
 
-                        Dim Debitos2 As Double = formula.SumIf(wsOperacion.Range(rrb(i, 9), rrb(i + ValorRepetido - 1, 9)), "BS", wsOperacion.Range(rrb(i, 8), rrb(i + ValorRepetido - 1, 8)))
-                        Dim Creditos2 As Double = formula.SumIf(wsOperacion.Range(rrb(i, 9), rrb(i + ValorRepetido - 1, 9)), "GL", wsOperacion.Range(rrb(i, 7), rrb(i + ValorRepetido - 1, 7)))
+                        Dim creditosBS As Double = formula.SumIf(wsOperacion.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "BS", wsOperacion.Range(datos(i, 8), datos(i + ValorRepetido - 1, 8)))
+                        Dim debitosGL As Double = formula.SumIf(wsOperacion.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "GL", wsOperacion.Range(datos(i, 7), datos(i + ValorRepetido - 1, 7)))
 
                         ' Rounding to two decimals keeps floating-point residue from blocking an
                         ' exact match, and the positive-amount test stops a group of all-zero rows
                         ' from counting as balanced.
-                        If Math.Round(Math.Abs((Creditos2 - Creditos) - (Debitos2 - Debitos)), 2) = 0 And (Creditos2 > 0 Or Creditos > 0 Or Debitos > 0 Or Debitos2 > 0) Then
-                            wsOperacion.Range(rrb(i, 13), rrb(i + ValorRepetido - 1, 13)).Value = "PARTIAL WITH EQUAL CODE ,REFERENCE AND DATES " & y
+                        If Math.Round(Math.Abs((debitosGL - creditosGL) - (creditosBS - debitosBS)), 2) = 0 And (debitosGL > 0 Or creditosGL > 0 Or debitosBS > 0 Or creditosBS > 0) Then
+                            wsOperacion.Range(datos(i, 13), datos(i + ValorRepetido - 1, 13)).Value = "PARTIAL WITH EQUAL CODE ,REFERENCE AND DATES " & y
                             y = y + 1
                             ' ColorIndex takes values 1 to 56. Colours are random, so two groups
                             ' may end up with the same one.
-                            wsOperacion.Range(rrb(i, 13), rrb(i + ValorRepetido - 1, 13)).Interior.ColorIndex = formula.RandBetween(1, 56)
+                            wsOperacion.Range(datos(i, 13), datos(i + ValorRepetido - 1, 13)).Interior.ColorIndex = formula.RandBetween(1, 56)
                             ' Moving i to the group's last row lets the outer Next resume after
                             ' the group, so its rows are not read again as the start of another
                             ' group.
@@ -64,19 +64,19 @@ Partial Module Conciliar
                 ' Group numbering restarts, so tolerance labels count from 1 on their own.
                 y = 1
                 For i = primerafila To totalfilas
-                    ValorRepetido = rrb(i, 15).Value
+                    ValorRepetido = datos(i, 15).Value
                     If ValorRepetido >= 2 Then
                         For j = i To i + ValorRepetido - 1
-                            Dim Debitos As Double = formula.SumIf(wsOperacion.Range(rrb(i, 9), rrb(i + ValorRepetido - 1, 9)), "BS", wsOperacion.Range(rrb(i, 7), rrb(i + ValorRepetido - 1, 7)))
-                            Dim Creditos As Double = formula.SumIf(wsOperacion.Range(rrb(i, 9), rrb(i + ValorRepetido - 1, 9)), "GL", wsOperacion.Range(rrb(i, 8), rrb(i + ValorRepetido - 1, 8)))
+                            Dim debitosBS As Double = formula.SumIf(wsOperacion.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "BS", wsOperacion.Range(datos(i, 7), datos(i + ValorRepetido - 1, 7)))
+                            Dim creditosGL As Double = formula.SumIf(wsOperacion.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "GL", wsOperacion.Range(datos(i, 8), datos(i + ValorRepetido - 1, 8)))
 
-                            Dim Debitos2 As Double = formula.SumIf(wsOperacion.Range(rrb(i, 9), rrb(i + ValorRepetido - 1, 9)), "BS", wsOperacion.Range(rrb(i, 8), rrb(i + ValorRepetido - 1, 8)))
-                            Dim Creditos2 As Double = formula.SumIf(wsOperacion.Range(rrb(i, 9), rrb(i + ValorRepetido - 1, 9)), "GL", wsOperacion.Range(rrb(i, 7), rrb(i + ValorRepetido - 1, 7)))
+                            Dim creditosBS As Double = formula.SumIf(wsOperacion.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "BS", wsOperacion.Range(datos(i, 8), datos(i + ValorRepetido - 1, 8)))
+                            Dim debitosGL As Double = formula.SumIf(wsOperacion.Range(datos(i, 9), datos(i + ValorRepetido - 1, 9)), "GL", wsOperacion.Range(datos(i, 7), datos(i + ValorRepetido - 1, 7)))
 
-                            If Math.Round(Math.Abs((Creditos2 - Creditos) - (Debitos2 - Debitos)), 2) <= ValorTolerancia And (Creditos2 > 0 Or Creditos > 0 Or Debitos > 0 Or Debitos2 > 0) Then
-                                wsOperacion.Range(rrb(i, 13), rrb(i + ValorRepetido - 1, 13)).Value = "PARTIAL WITH EQUAL CODE ,REFERENCE AND DATES AND AMOUNTS WITH TOLERANCE " & y
+                            If Math.Round(Math.Abs((debitosGL - creditosGL) - (creditosBS - debitosBS)), 2) <= ValorTolerancia And (debitosGL > 0 Or creditosGL > 0 Or debitosBS > 0 Or creditosBS > 0) Then
+                                wsOperacion.Range(datos(i, 13), datos(i + ValorRepetido - 1, 13)).Value = "PARTIAL WITH EQUAL CODE ,REFERENCE AND DATES AND AMOUNTS WITH TOLERANCE " & y
                                 y = y + 1
-                                wsOperacion.Range(rrb(i, 13), rrb(i + ValorRepetido - 1, 13)).Interior.ColorIndex = formula.RandBetween(1, 56)
+                                wsOperacion.Range(datos(i, 13), datos(i + ValorRepetido - 1, 13)).Interior.ColorIndex = formula.RandBetween(1, 56)
                                 i = i + ValorRepetido - 1
                                 Exit For
                             End If

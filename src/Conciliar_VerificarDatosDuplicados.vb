@@ -31,8 +31,7 @@ Partial Module Conciliar
             Globals.ThisWorkbook.Activate()
             Globals.ThisWorkbook.Worksheets("Matched").Activate()
 
-            Dim ActiveSheet As Excel.Range = Globals.ThisWorkbook.Worksheets("Matched").Cells
-            Dim sheet As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
+            Dim datos As Excel.Range = Globals.ThisWorkbook.Worksheets("Matched").Cells
 
             totalfilas = formula.Max(Globals.ThisWorkbook.Worksheets("Matched").Range("A" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row,
                                          Globals.ThisWorkbook.Worksheets("Matched").Range("B" & Globals.ThisWorkbook.Application.Rows.Count).End(Excel.XlDirection.xlUp).Row,
@@ -49,10 +48,10 @@ Partial Module Conciliar
 
                 ' A count above 1 over G2 to the last row means the value repeats. Zeros stay
                 ' unmarked even when repeated.
-                If formula.CountIf(Globals.ThisWorkbook.Worksheets("Matched").Range(ActiveSheet(2, 7), ActiveSheet(totalfilas, 7)), ActiveSheet(i, 7).Value) > 1 Then
-                    If ActiveSheet(i, 7).Value <> 0 Then
+                If formula.CountIf(Globals.ThisWorkbook.Worksheets("Matched").Range(datos(2, 7), datos(totalfilas, 7)), datos(i, 7).Value) > 1 Then
+                    If datos(i, 7).Value <> 0 Then
                         Globals.ThisWorkbook.Worksheets("Matched").Activate()
-                        ActiveSheet(i, 7).Interior.ColorIndex = 3
+                        datos(i, 7).Interior.ColorIndex = 3
                     End If
                 End If
 
@@ -62,10 +61,10 @@ Partial Module Conciliar
 
             For i = 2 To totalfilas
                 ' This is the same test for column H.
-                If formula.CountIf(Globals.ThisWorkbook.Worksheets("Matched").Range(ActiveSheet(2, 8), ActiveSheet(totalfilas, 8)), ActiveSheet(i, 8).Value) > 1 Then
-                    If ActiveSheet(i, 8).Value <> 0 Then
+                If formula.CountIf(Globals.ThisWorkbook.Worksheets("Matched").Range(datos(2, 8), datos(totalfilas, 8)), datos(i, 8).Value) > 1 Then
+                    If datos(i, 8).Value <> 0 Then
                         Globals.ThisWorkbook.Worksheets("Matched").Activate()
-                        ActiveSheet(i, 8).Interior.ColorIndex = 3
+                        datos(i, 8).Interior.ColorIndex = 3
                     End If
                 End If
             Next i
