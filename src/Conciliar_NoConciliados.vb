@@ -11,7 +11,7 @@ Partial Module Conciliar
         While seguir = True
             Globals.ThisWorkbook.Activate()
 
-            Dim Matched As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Matched"), Excel.Worksheet)
+            Dim Matched As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
             Dim celdas As Excel.Range = Globals.ThisWorkbook.Application.Cells
 
             ' Uses the last filled row of each of columns A to O, found by jumping up from the
@@ -22,7 +22,7 @@ Partial Module Conciliar
             Globals.ThisWorkbook.Worksheets("Matched").Copy(After:=Globals.ThisWorkbook.Sheets(Globals.ThisWorkbook.Worksheets.Count))
             Globals.ThisWorkbook.Worksheets(Globals.ThisWorkbook.Worksheets.Count).Name = "Unmatched"
 
-            Dim hojasinconciliar As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Unmatched"), Excel.Worksheet)
+            Dim hojasinconciliar As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Unmatched")
             ' The copy is emptied so the paste below lands on a blank sheet.
             hojasinconciliar.Cells.Clear()
 
@@ -30,8 +30,8 @@ Partial Module Conciliar
 
             ' Field 13 is column M; the "=" criterion keeps rows where M is empty. The range is
             ' always A:O.
-            CType(Matched, Excel._Worksheet).Range(celdas(1, 1), celdas(totalfilas, 15)).AutoFilter(13, "=", Excel.XlAutoFilterOperator.xlAnd)
-            CType(Matched, Excel._Worksheet).Range(celdas(1, 1), celdas(totalfilas, 15)).Copy()
+            Matched.Range(celdas(1, 1), celdas(totalfilas, 15)).AutoFilter(13, "=", Excel.XlAutoFilterOperator.xlAnd)
+            Matched.Range(celdas(1, 1), celdas(totalfilas, 15)).Copy()
 
             Globals.ThisWorkbook.Worksheets("Unmatched").Activate()
             Globals.ThisWorkbook.Worksheets("Unmatched").Cells(1, 1).Select()
@@ -54,8 +54,8 @@ Partial Module Conciliar
         While seguir = True
             Globals.ThisWorkbook.Activate()
 
-            Dim ws As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Matched"), Excel.Worksheet)
-            Dim hojasinconciliar As Excel.Worksheet = CType(Globals.ThisWorkbook.Worksheets("Unmatched"), Excel.Worksheet)
+            Dim ws As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
+            Dim hojasinconciliar As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Unmatched")
 
             Globals.ThisWorkbook.Worksheets("Unmatched").Activate()
             hojasinconciliar.Columns("A:O").Select()

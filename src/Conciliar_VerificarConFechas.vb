@@ -17,7 +17,7 @@ Partial Module Conciliar
             Dim Datos As Excel.Range
             Datos = Globals.ThisWorkbook.Worksheets("Matched").Cells
 
-            Dim ws = CType(Globals.ThisWorkbook.Worksheets("Matched"), Excel.Worksheet)
+            Dim ws As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
 
             Globals.ThisWorkbook.Worksheets("Matched").Activate
 
@@ -144,7 +144,7 @@ Partial Module Conciliar
     Sub OrdenarSumandoFinalConFechas()
         While seguir And parametro10
             Globals.ThisWorkbook.Activate()
-            Dim ws = CType(Globals.ThisWorkbook.Worksheets("Matched"), Excel.Worksheet)
+            Dim ws As Excel.Worksheet = Globals.ThisWorkbook.Worksheets("Matched")
             Globals.ThisWorkbook.Worksheets("Matched").Activate
 
             ws.Columns("A:O").Select()

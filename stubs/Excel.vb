@@ -229,13 +229,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
     End Class
 
-    ''' <summary>Excel's worksheet interface; the project casts to it to reach Range.</summary>
-    Public Interface _Worksheet
-        Property Range(Cell1 As Object, Optional Cell2 As Object = Nothing) As Object
-    End Interface
-
     Public Class Worksheet
-        Implements _Worksheet
         Friend ReadOnly Book As Workbook
         Friend ReadOnly Xl As IXLWorksheet
         Friend Selected As XRange
@@ -273,7 +267,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         ''' <summary>A range by address ("A1", "A1:I1", "J:J") or by its corner cells. Setting it sets
         ''' the range's value, as Excel's late-bound default member does.</summary>
-        Default Public Property Range(Cell1 As Object, Optional Cell2 As Object = Nothing) As Object Implements _Worksheet.Range
+        Default Public Property Range(Cell1 As Object, Optional Cell2 As Object = Nothing) As Object
             Get
                 If TypeOf Cell1 Is String Then Return Parse(CStr(Cell1))
                 Dim a As XRange = Cell1, b As XRange = If(Cell2, Cell1)
