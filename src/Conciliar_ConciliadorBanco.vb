@@ -1,5 +1,4 @@
 Imports Microsoft.Office.Interop
-Imports Microsoft.Office.Interop.Excel
 Partial Module Conciliar
     ''' <summary>
     ''' Runs at most once and only while seguir is True. The Do loop with Exit Do works as an If

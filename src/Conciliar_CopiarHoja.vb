@@ -1,7 +1,4 @@
-Imports Microsoft.Office.Interop
 Imports Excel = Microsoft.Office.Interop.Excel
-Imports Microsoft.Office.Core
-Imports Microsoft.Office.Tools.Excel
 Partial Module Conciliar
 
     Sub CopiarHoja()

@@ -1,4 +1,3 @@
-Imports Bank_Reconciliation.Variables
 Imports Excel = Microsoft.Office.Interop.Excel
 Partial Module Conciliar
     ''' <summary>

@@ -1,4 +1,3 @@
-Imports System.Windows.Forms
 Imports Excel = Microsoft.Office.Interop.Excel
 
 Partial Module Conciliar

@@ -1,6 +1,4 @@
 Imports Microsoft.Office.Interop
-Imports System.Runtime
-Imports Microsoft.Office.Tools.Excel
 Imports Microsoft.Office.Interop.Excel
 Partial Module Conciliar
     Sub RepetidosSumandosConFechas()

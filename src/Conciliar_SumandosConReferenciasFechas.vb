@@ -1,8 +1,4 @@
-Imports Microsoft.Office.Core
-Imports Microsoft.Office.Interop
 Imports Microsoft.Office.Interop.Excel
-Imports Microsoft.Office.Tools.Excel
-Imports Microsoft.VisualBasic.FileIO
 Imports Excel = Microsoft.Office.Interop.Excel
 
 Partial Module Conciliar

@@ -1,8 +1,4 @@
-Imports System.Reflection
-Imports Microsoft.Office.Core
 Imports Excel = Microsoft.Office.Interop.Excel
-
-Imports DataTable = System.Data.DataTable
 
 Partial Module Conciliar
 

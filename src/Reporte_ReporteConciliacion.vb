@@ -1,11 +1,4 @@
-Imports Microsoft.Office.Interop
-Imports Microsoft.Office.Interop.Excel
-Imports Microsoft.VisualBasic.ApplicationServices
-Imports Microsoft.VisualBasic.FileIO
 Module Reporte
-#Region "Variables Globales"
-
-#End Region
     Public Sub ReporteConciliacion()
         seguir = True
         Globals.ThisWorkbook.Activate()
