@@ -92,7 +92,7 @@ Friend Class Host
     ''' <summary>The rows of a sheet from row 2, as the text of columns A to lastColumn, blanks as "".</summary>
     Public Function Rows(name As String, lastColumn As Integer) As List(Of String())
         Dim ws = Sheet(name)
-        Dim last = Enumerable.Range(1, lastColumn).Max(Function(c) CInt(ws.Cells(1048576, c).End(Excel.XlDirection.xlUp).Row))
+        Dim last = Enumerable.Range(1, lastColumn).Max(Function(c) CInt(ws.Cells(ws.Rows.Count, c).End(Excel.XlDirection.xlUp).Row))
         Return Enumerable.Range(2, Math.Max(0, last - 1)).Select(Function(r) Enumerable.Range(1, lastColumn).Select(Function(c) Text(ws.Cells(r, c).Value)).ToArray()).ToList()
     End Function
     '''<summary>The amount in column D beside a caption in column A or C of the statement.</summary>
